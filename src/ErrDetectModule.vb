@@ -1,0 +1,6 @@
+Public Module errDetectModule
+    Public Const ENUM_OFFSET_QUANTMODE As Integer = 101
+    Public Const ENUM_OFFSET_RAWFILEMODE As Integer = 229
+
+
+End Module
