@@ -631,7 +631,7 @@ Public Class MMaaSequence
     ''' </summary>
     Public Shared Sub AddMetOxPepts(ByRef aPeptList As ArrayList)
         Dim i As Integer
-        For i = 1 To aPeptList.Count - 1
+        For i = 0 To aPeptList.Count - 1
             Dim lNumMets As Integer = GetNumMet(CStr(aPeptList.Item(i)))
             If lNumMets = 0 Then
                 ' do nothing

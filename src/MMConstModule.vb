@@ -20,4 +20,13 @@ Public Module MMConstModule
     Public Const MASS_DISTR_WIDTH_C1 As Double = 0.0002 ' for mass calibration
     Public Const NUM_SEGMENTS As Integer = 6 ' When using NAME as a key in mass calibration.
 
+    Public Enum missedCleavEnum
+        mmNoMissedCleavage
+        mmOneMissedCleavage
+    End Enum
+
+    Public Enum enzymeEnum
+        mmTrypsin
+    End Enum
+
 End Module

@@ -11,6 +11,10 @@ Public Class frmHelpMSQuant
 
     End Sub
 
+    ''' <summary>
+    ''' The help text is the file help.txt beside App.exe.
+    ''' </summary>
     Private Sub frmHelpMSQuant_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        txtHelpBox.Text = System.IO.File.ReadAllText(System.IO.Path.Combine(MSQuant.quantApplication.appPath(), "help.txt"))
     End Sub
 End Class

@@ -56,7 +56,7 @@ Public Class quantApplication
     ''' </summary>
     Public Shared Function peptideTableHeaders(ByVal anExportHeader As String) As String
         Dim leadingTabs As String = vbTab & vbTab & vbTab & vbTab
-        Dim toReturn As String = "" & anExportHeader & vbCrLf & vbCrLf & leadingTabs & "Sequence" & vbTab & "MCR (Mass charge ratio)" & vbTab & "Measured mass" & vbTab & "Charge" & vbTab & "score" & vbTab & "I w.t." & vbTab & "XIC WT [Da*secs]" & vbTab & "ratio" & vbTab & "st.dev." & vbTab & "LC centroid [secs]" & vbTab & "LC peak width [secs]" & vbTab & "LC, MS/MS event [secs]" & vbTab & "LC peak detection centroid [secs]" & vbTab & "LC max time [secs]" & vbTab & "LC max intensity [sumCounts]" & vbTab & "MascotCalculatedMass [Da]" & vbTab & "calibratedMeasuredMCR [Da]" & vbTab & "calibratedMeasuredMass [Da]" & vbTab & "neutralMScentroidForLCMax [Da]" & vbTab & "Bad peak" & vbTab & "Bad peak text" & vbTab & vbTab & "High ratio" & vbTab & "High st.dev." & vbTab & "Ratios correlation" & vbTab & "Peptide rank" & vbTab & "Peptide delta score" & vbTab & "Result file" & vbTab & "Modifications" & vbTab & "Mascot protein hit number" & vbTab & "Isotope intensity" & vbTab & "Higher isotope intensity" & vbTab & "Raw file path" & vbTab & "Naked seq" & vbTab & "Max WT for checked" & vbTab & "Peptide mass, no mods" & vbTab & "Sequence with mods" & vbTab & "Uncalibrated MS centroid MCR [Da]" & vbTab & "Checked" & vbTab & "Calibrated MS Centroid Mass" & vbTab & vbCrLf
+        Dim toReturn As String = "" & anExportHeader & vbCrLf & vbCrLf & leadingTabs & "Sequence" & vbTab & "MCR (Mass charge ratio)" & vbTab & "Measured mass" & vbTab & "Charge" & vbTab & "score" & vbTab & "I w.t." & vbTab & "XIC WT [Da*secs]" & vbTab & "ratio" & vbTab & "st.dev." & vbTab & "LC centroid [secs]" & vbTab & "LC peak width [secs]" & vbTab & "LC, MS/MS event [secs]" & vbTab & "LC peak detection centroid [secs]" & vbTab & "LC max time [secs]" & vbTab & "LC max intensity [sumCounts]" & vbTab & "MascotCalculatedMass [Da]" & vbTab & "calibratedMeasuredMCR [Da]" & vbTab & "calibratedMeasuredMass [Da]" & vbTab & "neutralMScentroidForLCMax [Da]" & vbTab & "Bad peak" & vbTab & "Bad peak text" & vbTab & "High ratio" & vbTab & "High st.dev." & vbTab & "Ratios correlation" & vbTab & "Peptide rank" & vbTab & "Peptide delta score" & vbTab & "Result file" & vbTab & "Modifications" & vbTab & "Mascot protein hit number" & vbTab & "Isotope intensity" & vbTab & "Higher isotope intensity" & vbTab & "Raw file path" & vbTab & "Naked seq" & vbTab & "Max WT for checked" & vbTab & "Peptide mass, no mods" & vbTab & "Sequence with mods" & vbTab & "Uncalibrated MS centroid MCR [Da]" & vbTab & "Checked" & vbTab & "Calibrated MS Centroid Mass" & vbTab & vbCrLf
         Return toReturn
     End Function
 
@@ -83,18 +83,18 @@ Public Class quantApplication
             If (Not aOnlyIncludeQuantified) Or (thePept.stableIsotopeRatio > 1.0E-08 And thePept.useForQuantitation) Then
 
                 Dim aProtAcc As String = aProt.accNum
-                ' Once a peptide carries an imported accession, protString is replaced and not
-                ' restored. Later peptides of this protein without one still print the replaced
-                ' prefix.
+                ' A peptide with an imported accession prints it in place of the protein's; the
+                ' protein's later peptides print the protein again.
+                Dim peptProtString As String = protString
                 If thePept.importedAcc <> "" Then
                     aProtAcc = thePept.importedAcc
                     ' The trailing tab leaves an empty field where the protein name would be. The
                     ' sequence therefore stays in the fifth column, with "0.0" in place of the
                     ' protein MW.
-                    protString = aProtAcc & vbTab & "0.0" & vbTab & "Da" & vbTab
+                    peptProtString = aProtAcc & vbTab & "0.0" & vbTab & "Da" & vbTab
                 End If
 
-                toReturn.Append(protString)
+                toReturn.Append(peptProtString)
 
                 toReturn.Append(vbTab & thePept.AASequence & vbTab)
                 toReturn.Append(thePept.measuredMZ & vbTab)
@@ -188,9 +188,8 @@ Public Class quantApplication
 
         Dim toReturn As String = theHeader & theQuantModeStr & proteinString(aProt) & vbCrLf
 
-        ' peptideTableHeaders puts its argument in front of the column headers and returns both,
-        ' so whatever is passed here appears in the result of this line.
-        toReturn += peptideTableHeaders(toReturn)
+        ' peptideTableHeaders puts its argument in front of the column headers and returns both.
+        toReturn = peptideTableHeaders(toReturn)
 
         toReturn += NakedPeptideTable(aProt, aOnlyIncludeQuantified, anApp)
 
@@ -848,9 +847,8 @@ Public Class quantApplication
         useDefaultValues = True
 
         ' The default XML already contains doNotInsertNewPeptides set to true. So when no file
-        ' exists, the lookup below finds that node, useDefaultValues becomes False, the loaded
-        ' value True replaces the False from defaultCorrSettings, and nothing is written to disk
-        ' in this call.
+        ' exists, the lookup below finds that node, useDefaultValues becomes False, and the loaded
+        ' value True replaces the False from defaultCorrSettings; the file is written below.
         Dim anInDefaultXML As String = "<SOAP-ENV:Envelope" & vbCrLf & "    xmlns:xsi=""http://www.w3.org/2001/XMLSchema-instance""                 " & vbCrLf & "    xmlns:xsd=""http://www.w3.org/2001/XMLSchema""                          " & vbCrLf & "    xmlns:SOAP-ENC=""http://schemas.xmlsoap.org/soap/encoding/""            " & vbCrLf & "    xmlns:SOAP-ENV=""http://schemas.xmlsoap.org/soap/envelope/""            " & vbCrLf & "    xmlns:clr=""http://schemas.microsoft.com/soap/encoding/clr/1.0""        " & vbCrLf & "    SOAP-ENV:encodingStyle=""http://schemas.xmlsoap.org/soap/encoding/"">   " & vbCrLf & "  <SOAP-ENV:Body>                                                           " & vbCrLf & "    <a1:correlationSettingsStructure                                        " & vbCrLf & "        id=""ref-1""                                                        " & vbCrLf & "        xmlns:a1=""http://schemas.microsoft.com/clr/nsassem/massSpectrometryBase/Mascot%20Parser%2C%20Version%3D1.0.1419.18653%2C%20Culture%3Dneutral%2C%20PublicKeyToken%3Dnull"">  " & vbCrLf & "      <doNotInsertNewPeptides>true</doNotInsertNewPeptides>  " & vbCrLf & "    </a1:correlationSettingsStructure>                       " & vbCrLf & "  </SOAP-ENV:Body>                                           " & vbCrLf & "</SOAP-ENV:Envelope>                                         " & vbCrLf
         Dim anInNamespaceSpecificationForStructure As String = "http://schemas.microsoft.com/clr/nsassem/massSpectrometryBase/Mascot%20Parser%2C%20Version%3D1.0.1419.18653%2C%20Culture%3Dneutral%2C%20PublicKeyToken%3Dnull"
 
@@ -876,7 +874,7 @@ Public Class quantApplication
             useDefaultValues = True
         End Try
 
-        If useDefaultValues Then
+        If useDefaultValues Or Not System.IO.File.Exists(mCorrelationSettingsFileName_FullPath) Then
             PersistCorrSettings()
         Else
             Dim ehh As Integer = 9

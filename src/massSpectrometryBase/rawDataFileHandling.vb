@@ -192,7 +192,7 @@ Public MustInherit Class rawDataFileHandling
         ' Reads from the file opened last. mTag stays -1 until newCurrentFile has opened one, and
         ' a spectrum must also be selected first.
         Trace.Assert(mTag > 0, "PIL ASSERT. mTag > 0. In maxYValueInMassRange().")
-        Call DataPoints(aStartMass, anEndMass, mTag, datapoints, dataPointsInfo)
+        Call Me.DataPoints(aStartMass, anEndMass, mTag, datapoints, dataPointsInfo)
         maxY = dataPointsInfo.maxY
         numberOfDatapoints = datapoints.Count
         ' When the range holds any points the maximum must be positive. For an empty range, maxY
