@@ -109,7 +109,7 @@ Namespace AxXCALIBURDISPLAYSLib
                 Dim bottom As Single = Height - 1
                 Dim points(n - 1) As PointF
                 For i As Integer = 0 To n - 1
-                    points(i) = New PointF(CSng((data(0, i) - minX) / xSpan * Width), CSng(bottom - data(1, i) / maxY * (Height - 2)))
+                    points(i) = New PointF(CSng((data(0, i) - minX) / xSpan * (Width - 1)), CSng(bottom - data(1, i) / maxY * (Height - 2)))
                 Next
                 If Plotting = XCALIBURDISPLAYSLib.XSpecPlottingStyles.xpsLines Then
                     If n > 1 Then e.Graphics.DrawLines(Pens.Blue, points)
