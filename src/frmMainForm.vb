@@ -8,7 +8,6 @@ Public Class frmMainForm
 
     Private mApplication As quantApplication
     Private mOptions As OptionsStruct2
-    Private mCorrSettings As massSpectrometryBase.correlationSettingsStructure
 
     Public Sub New()
         MyBase.New()
@@ -20,7 +19,8 @@ Public Class frmMainForm
         mApplication = New quantApplication
         mApplication.loadQuantitationDefinitions("quantitationDefinitions.xml")
         mApplication.loadOptions("options.xml", mOptions)
-        mApplication.loadCorrSettings("correlationSettings.xml", mCorrSettings)
+        Dim corrSettings As massSpectrometryBase.correlationSettingsStructure
+        mApplication.loadCorrSettings("correlationSettings.xml", corrSettings)
         mApplication.loadMiscSettings("miscSettings.xml")
         showOptions()
     End Sub
@@ -38,8 +38,7 @@ Public Class frmMainForm
     ''' Called by frmCorrelationSettings on OK: saves the settings.
     ''' </summary>
     Public Sub setCorrSettings(ByVal aSettings As massSpectrometryBase.correlationSettingsStructure)
-        mCorrSettings = aSettings
-        mApplication.newCorrelationSettings(mCorrSettings)
+        mApplication.newCorrelationSettings(aSettings)
     End Sub
 
     Private Sub showOptions()
