@@ -102,7 +102,7 @@ Partial Class frmMainForm
         Me.Controls.AddRange(New System.Windows.Forms.Control() {Me.StatusBar1})
         Me.Menu = Me.MainMenu1
         Me.Name = "frmMainForm"
-        Me.Text = "MSQuant"
+        Me.Text = "Peptide quantitation"
         Me.ResumeLayout(False)
 
     End Sub
