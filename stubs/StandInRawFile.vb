@@ -17,12 +17,10 @@ Friend Class StandInScan
 End Class
 
 Friend Class StandInRawFile
-    Public ReadOnly FilePath As String
     Public ReadOnly Title As String
     Public ReadOnly Scans As New List(Of StandInScan)
 
     Public Sub New(ByVal aPath As String)
-        FilePath = aPath
         Dim curScan As StandInScan = Nothing
         For Each rawLine As String In System.IO.File.ReadAllLines(aPath)
             Dim line As String = rawLine.Trim()
