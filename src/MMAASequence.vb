@@ -368,12 +368,12 @@ Public Class MMaaSequence
 
         ' aArray(0) = y1 = last residue + 19.0178, and each later slot adds the next residue
         ' toward the N terminus.
-        For lAaCtr = aMaxCalcArrIdx + 1 To 1 Step -1 ' assume that first AA is a letter.
+        For lAaCtr = aSeq.Length - 1 To aSeq.Length - 1 - aMaxCalcArrIdx Step -1 ' assume that first AA is a letter.
             Dim lAA As Char = aSeq.Chars(lAaCtr)
             Dim lAddedMass As Double = lMassArr(AscW(lAA))
             lResMass += lAddedMass
 
-            aArray(aMaxCalcArrIdx + 1 - lAaCtr) = lResMass
+            aArray(aSeq.Length - 1 - lAaCtr) = lResMass
         Next
     End Sub
 
@@ -427,50 +427,49 @@ Public Class MMaaSequence
         effectiveMasses(aModStr, lArgMass, lLeuMass, lMetMass, lCysMass)
 
         Dim lResCh As Char
-        ' CInt rounds to the nearest whole number (banker's rounding at .5), so matching is by
-        ' nominal mass and aMassAcc is not applied. For example, 71.2 becomes 71, which gives "A".
-        Select Case CInt(aMassDiff)
-            Case 71
+        ' A residue matches when its mass lies within aMassAcc of the difference.
+        Select Case aMassDiff
+            Case ALA_MONO_MASS - aMassAcc To ALA_MONO_MASS + aMassAcc
                 lResCh = "A"c
-            ' Select Case takes the first matching Case, so 113 returns "I" (unless Leu is
-            ' labelled to 116), and 128 returns "K" and never "Q".
-            Case CInt(lCysMass)
+            ' Select Case takes the first matching Case, so unlabelled Leu, which has the mass of
+            ' Ile, returns "I".
+            Case lCysMass - aMassAcc To lCysMass + aMassAcc
                 lResCh = "C"c
-            Case CInt(115)
+            Case ASP_MONO_MASS - aMassAcc To ASP_MONO_MASS + aMassAcc
                 lResCh = "D"c
-            Case 129
+            Case GLU_MONO_MASS - aMassAcc To GLU_MONO_MASS + aMassAcc
                 lResCh = "E"c
-            Case CInt(147)
+            Case PHE_MONO_MASS - aMassAcc To PHE_MONO_MASS + aMassAcc
                 lResCh = "F"c
-            Case CInt(57)
+            Case GLY_MONO_MASS - aMassAcc To GLY_MONO_MASS + aMassAcc
                 lResCh = "G"c
-            Case 137
+            Case HIS_MONO_MASS - aMassAcc To HIS_MONO_MASS + aMassAcc
                 lResCh = "H"c
-            Case CInt(113)
+            Case IIE_MONO_MASS - aMassAcc To IIE_MONO_MASS + aMassAcc
                 lResCh = "I"c
-            Case 128
+            Case LYS_MONO_MASS - aMassAcc To LYS_MONO_MASS + aMassAcc
                 lResCh = "K"c
-            Case CInt(lLeuMass)
+            Case lLeuMass - aMassAcc To lLeuMass + aMassAcc
                 lResCh = "L"c
-            Case CInt(lMetMass)
+            Case lMetMass - aMassAcc To lMetMass + aMassAcc
                 lResCh = "M"c
-            Case CInt(114)
+            Case ASN_MONO_MASS - aMassAcc To ASN_MONO_MASS + aMassAcc
                 lResCh = "N"c
-            Case 97
+            Case PRO_MONO_MASS - aMassAcc To PRO_MONO_MASS + aMassAcc
                 lResCh = "P"c
-            Case 128
+            Case GLN_MONO_MASS - aMassAcc To GLN_MONO_MASS + aMassAcc
                 lResCh = "Q"c
-            Case CInt(lArgMass)
+            Case lArgMass - aMassAcc To lArgMass + aMassAcc
                 lResCh = "R"c
-            Case 87
+            Case SER_MONO_MASS - aMassAcc To SER_MONO_MASS + aMassAcc
                 lResCh = "S"c
-            Case 101
+            Case THR_MONO_MASS - aMassAcc To THR_MONO_MASS + aMassAcc
                 lResCh = "T"c
-            Case 99
+            Case VAL_MONO_MASS - aMassAcc To VAL_MONO_MASS + aMassAcc
                 lResCh = "V"c
-            Case 186
+            Case TRP_MONO_MASS - aMassAcc To TRP_MONO_MASS + aMassAcc
                 lResCh = "W"c
-            Case 163
+            Case TYR_MONO_MASS - aMassAcc To TYR_MONO_MASS + aMassAcc
                 lResCh = "Y"c
             Case Else
                 ' The character "0" means no residue matched.

@@ -127,8 +127,9 @@ Public Class frmFinneganSpectra
         Dim startIndex, endIndex As Integer
         Dim startFound As Boolean = False
 
+        ' With no sample inside the range, endIndex stays one below startIndex and none is plotted.
         startIndex = 0
-        endIndex = 0
+        endIndex = -1
         ' Assumes samples are sorted by ascending Xsig; the loop stops at the first sample past
         ' mEndMass.
         For i = 0 To lastSampleIndex
@@ -139,6 +140,7 @@ Public Class frmFinneganSpectra
             If anXsigValue >= mStartMass Then
                 If Not startFound Then
                     startIndex = i
+                    endIndex = i - 1
                     startFound = True
                 End If
                 If anXsigValue <= mEndMass Then
@@ -151,7 +153,7 @@ Public Class frmFinneganSpectra
             End If
         Next i
 
-        Trace.Assert(endIndex >= startIndex, "PIL ASSERT. endIndex >= startIndex, in updateData()/frmFinneganSpectra.vb.")
+        Trace.Assert(endIndex >= startIndex - 1, "PIL ASSERT. endIndex >= startIndex - 1, in updateData()/frmFinneganSpectra.vb.")
 
         Dim totalNumberOfSamplesOverDefinedInterval As Integer
         totalNumberOfSamplesOverDefinedInterval = endIndex - startIndex + 1

@@ -102,6 +102,19 @@
         Assert.AreEqual(40.0, pept.LCpeakDetectionTimeCentroidSeconds, 0.000001)
     End Sub
 
+    <Test()> Public Sub ACycleRangeWithoutAnMSScanLeavesTheProfileEmpty()
+        Dim pept As PeptideHitStructure = Peptide()
+        Dim prot As ProteinHitStructure
+        prot.pepts = New ArrayList(New Object() {pept})
+        Dim rawFile As rawDataFileHandling = OpenRawFile(rawFileModeEnum.enumFinnegan, WriteRawFile("nomsscan.raw", "scan 5 ms2 500" & vbLf & "150 1" & vbLf & "scan 10 ms" & vbLf & "500 10" & vbLf))
+        Dim finder As New FindLCpeaks
+        finder.initLCPeakFind(1, 1, pept, rawFile, prot, 0, 0.0, 1.0, 0.2, 0.0, FindLCpeaks.doQuantModeClassification(ModeWithID(3001)))
+        Assert.IsFalse(finder.doChunkLCPeakFind())
+        Dim startCycle, endCycle As Integer
+        finder.GetLCprofileResult(pept, startCycle, endCycle)
+        Assert.AreEqual(0, pept.lowerLCpeakProfile.Count)
+    End Sub
+
     <Test()> Public Sub APeptideWithBothLabelsIsInvalidated()
         Dim quantMode As quantitationModeStructure = ModeWithID(3002)
         Dim quantValues As quantValuesStructure

@@ -17,6 +17,12 @@
         MMaaSequence.bIonArray(peptide, ions, lastIndex, MODS, New ArrayList)
         Assert.AreEqual(5, lastIndex)
         Assert.AreEqual(PROTON_MASS + PRO_MONO_MASS + GLU_MONO_MASS, ions(1), 0.000000001)
+        ' A peptide longer than the ladder still starts its y ions at the C-terminal residue.
+        Dim longPeptide As String = New String("G"c, MAX_Y_IONS_TO_DISPLAY + 5) & "AR"
+        MMaaSequence.yIonArray(longPeptide, ions, lastIndex, MODS, New ArrayList)
+        Assert.AreEqual(MAX_Y_IONS_TO_DISPLAY - 1, lastIndex)
+        Assert.AreEqual(Y_ION_OFFSET + ARG_MONO_MASS_NORMAL, ions(0), 0.000000001)
+        Assert.AreEqual(Y_ION_OFFSET + ARG_MONO_MASS_NORMAL + ALA_MONO_MASS, ions(1), 0.000000001)
 
         Dim protein As String = "MSSKAMR"
         Dim pieces As ArrayList = MMaaSequence.SplitToPeptArrayList(protein)
@@ -26,6 +32,11 @@
 
         ' AAAAAAAAAAK (856 Da) and AAAAAAAAAAR (884 Da) are observable, GK is too small.
         Assert.AreEqual(2, New MMaaSequence("aaaaaaaaaakgkaaaaaaaaaar").numObsTrypPepts())
+    End Sub
+
+    <Test()> Public Sub AResidueIsFoundFromAMassDifferenceWithinTheAccuracy()
+        Assert.AreEqual("Q"c, MMaaSequence.GetAAFromMasses(1000.0, 1000.0 + GLN_MONO_MASS, 0.01, MODS))
+        Assert.AreEqual("0"c, MMaaSequence.GetAAFromMass(ALA_MONO_MASS + 0.2, 0.01, MODS))
     End Sub
 
     <Test()> Public Sub CalcMWUsesTheLabelledResidueMasses()

@@ -54,17 +54,21 @@
         Assert.AreEqual(0.0, rawFile.maxYValueInMassRange(600.0, 700.0))
     End Sub
 
-    Private Function SpectrumWindow() As frmFinneganSpectra
-        Dim signal As New ArrayList
+    Private Function Signal() As ArrayList
+        Dim toReturn As New ArrayList
         For Each point As Double() In New Double()() {New Double() {385, 5000}, New Double() {400, 1000}, New Double() {440, 200}, New Double() {460, 300}, New Double() {500, 900}}
             Dim sig As signalStructure
             sig.Xsig = point(0)
             sig.Ysig = point(1)
-            signal.Add(sig)
+            toReturn.Add(sig)
         Next
+        Return toReturn
+    End Function
+
+    Private Function SpectrumWindow() As frmFinneganSpectra
         Dim window As New frmFinneganSpectra(OpenRawFile(rawFileModeEnum.enumFinnegan, WriteRawFile("window.raw", RAW_TEXT)))
         window.setZoomRange(400.0, 500.0)
-        window.updateData(signal)
+        window.updateData(Signal())
         window.Show()
         Return window
     End Function
@@ -88,6 +92,19 @@
         ClickAt(window, 0)
         ' 375 to 425 is clamped to 390 to 425, which leaves out the point at 385 (5000).
         Assert.AreEqual("Maximum: 1000.0", window.lblMaxValue.Text)
+        window.Close()
+    End Sub
+
+    <Test()> Public Sub AZoomRangeWithoutSamplesPlotsNone()
+        Dim window As frmFinneganSpectra = SpectrumWindow()
+        ' The first sample above 470 (500) lies past 480; all samples lie below 600.
+        For Each range As Double() In New Double()() {New Double() {470, 480}, New Double() {600, 700}}
+            window.setZoomRange(range(0), range(1))
+            window.updateData(Signal())
+            Assert.AreEqual("Maximum: -1000000000.0", window.lblMaxValue.Text)
+        Next
+        window.updateData(New ArrayList)
+        Assert.AreEqual("Maximum: -1000000000.0", window.lblMaxValue.Text)
         window.Close()
     End Sub
 

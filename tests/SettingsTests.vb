@@ -87,6 +87,14 @@
         Assert.IsTrue(settings.doNotInsertNewPeptides)
     End Sub
 
+    <Test()> Public Sub AnUnreadableMiscSettingsFileIsReplacedWithTheDefaultsWhenSaved()
+        System.IO.File.WriteAllText(SettingsPath("miscSettings.xml"), "not a settings file")
+        Dim app As New quantApplication
+        Assert.AreEqual(2, CountMessageBoxes(Sub() app.loadMiscSettings("miscSettings.xml")))
+        app.PersistMiscSettings()
+        StringAssert.Contains("<absoluteMassWindowForXIC>", System.IO.File.ReadAllText(SettingsPath("miscSettings.xml")))
+    End Sub
+
     <Test()> Public Sub HelpShowsTheHelpText()
         Dim help As New frmHelpMSQuant
         help.Show()

@@ -495,9 +495,11 @@ Public Class quantApplication
             ' Deserialize the object from the file and
             ' assign the reference to the local variable.
             Dim theFormatter As SoapFormatter = New SoapFormatter(Nothing, New StreamingContext(StreamingContextStates.File))
-            toReturn = theFormatter.Deserialize(TheStream)
-
-            TheStream.Close()
+            Try
+                toReturn = theFormatter.Deserialize(TheStream)
+            Finally
+                TheStream.Close()
+            End Try
 
         Else
             FENRENOR_PersistObject(fileName, aDefault)
@@ -522,10 +524,10 @@ Public Class quantApplication
 
         defaultMiscSettings(mMiscSettingsStructure2)
 
-        Try
-            Dim anInDefaultXML As String = "<SOAP-ENV:Envelope   " & vbCrLf & "    xmlns:xsi=""http://www.w3.org/2001/XMLSchema-instance""                " & vbCrLf & "    xmlns:xsd=""http://www.w3.org/2001/XMLSchema""                         " & vbCrLf & "    xmlns:SOAP-ENC=""http://schemas.xmlsoap.org/soap/encoding/""           " & vbCrLf & "    xmlns:SOAP-ENV=""http://schemas.xmlsoap.org/soap/envelope/""           " & vbCrLf & "    xmlns:clr=""http://schemas.microsoft.com/soap/encoding/clr/1.0""       " & vbCrLf & "    SOAP-ENV:encodingStyle=""http://schemas.xmlsoap.org/soap/encoding/"">  " & vbCrLf & "  <SOAP-ENV:Body>                                                        " & vbCrLf & "    <a1:miscSettingsStructure id=""ref-1""                                 " & vbCrLf & "        xmlns:a1=""http://schemas.microsoft.com/clr/nsassem/massSpectrometryBase/Mascot%20Parser%2C%20Version%3D1.0.1419.18653%2C%20Culture%3Dneutral%2C%20PublicKeyToken%3Dnull"">  " & vbCrLf & "                                  " & vbCrLf & "    </a1:miscSettingsStructure>   " & vbCrLf & "  </SOAP-ENV:Body>                " & vbCrLf & "</SOAP-ENV:Envelope>              " & vbCrLf
-            Dim anInNamespaceSpecificationForStructure As String = "http://schemas.microsoft.com/clr/nsassem/massSpectrometryBase/Mascot%20Parser%2C%20Version%3D1.0.1419.18653%2C%20Culture%3Dneutral%2C%20PublicKeyToken%3Dnull"
+        Dim anInDefaultXML As String = "<SOAP-ENV:Envelope   " & vbCrLf & "    xmlns:xsi=""http://www.w3.org/2001/XMLSchema-instance""                " & vbCrLf & "    xmlns:xsd=""http://www.w3.org/2001/XMLSchema""                         " & vbCrLf & "    xmlns:SOAP-ENC=""http://schemas.xmlsoap.org/soap/encoding/""           " & vbCrLf & "    xmlns:SOAP-ENV=""http://schemas.xmlsoap.org/soap/envelope/""           " & vbCrLf & "    xmlns:clr=""http://schemas.microsoft.com/soap/encoding/clr/1.0""       " & vbCrLf & "    SOAP-ENV:encodingStyle=""http://schemas.xmlsoap.org/soap/encoding/"">  " & vbCrLf & "  <SOAP-ENV:Body>                                                        " & vbCrLf & "    <a1:miscSettingsStructure id=""ref-1""                                 " & vbCrLf & "        xmlns:a1=""http://schemas.microsoft.com/clr/nsassem/massSpectrometryBase/Mascot%20Parser%2C%20Version%3D1.0.1419.18653%2C%20Culture%3Dneutral%2C%20PublicKeyToken%3Dnull"">  " & vbCrLf & "                                  " & vbCrLf & "    </a1:miscSettingsStructure>   " & vbCrLf & "  </SOAP-ENV:Body>                " & vbCrLf & "</SOAP-ENV:Envelope>              " & vbCrLf
+        Dim anInNamespaceSpecificationForStructure As String = "http://schemas.microsoft.com/clr/nsassem/massSpectrometryBase/Mascot%20Parser%2C%20Version%3D1.0.1419.18653%2C%20Culture%3Dneutral%2C%20PublicKeyToken%3Dnull"
 
+        Try
             Dim toReturn As XmlNode
             toReturn = optionsFileLoad(mMiscOptionsFileName_FullPath, "miscSettingsStructure", 600, anInDefaultXML, anInNamespaceSpecificationForStructure, mMiscSettingsDOM, mMiscSettingsNsManager)
 
@@ -540,6 +542,10 @@ Public Class quantApplication
             End If
         Catch ex As Exception
             MsgBox("Could load settings from options file " & mMiscOptionsFileName_FullPath & ". Using default values instead." & vbCrLf & vbCrLf & "Some details, exception: " & ex.Message & "..........")
+            Dim hej As XmlNode
+            ' Same rebuild as in loadOptions, so that PersistMiscSettings has a misc settings DOM
+            ' to write into.
+            hej = optionsFileLoad("xyz921.xml", "miscSettingsStructure", 600, anInDefaultXML, anInNamespaceSpecificationForStructure, mMiscSettingsDOM, mMiscSettingsNsManager)
         End Try
 
     End Sub

@@ -70,7 +70,7 @@ Namespace massSpectrometryBase
             ' This is the time of the first spectrum. It is used below so that a spectrum is
             ' already loaded once the file is open.
             time_secs = mANALYSTCOM_WiffFile.GetActualTimeFromPeriodAndCycle _
-                                                (1, 0, 0, experimentNumber)
+                                                (mSampleNumberInRawFile, 0, 0, experimentNumber)
 
             periodNumber = 0
             ' The cycle count for period 0 is taken as the number of spectra. Spectra are numbered

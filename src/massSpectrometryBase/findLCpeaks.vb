@@ -256,25 +256,28 @@ Namespace massSpectrometryBase
                 End If
 
                 mPept.neutralMScentroidForLCMax = lMaxIntensityNeutralMass
-                Dim lTempSignal As signalStructure
+                ' With no LC point there is no peak whose cycles could be read.
+                If lNumberOfLCpoints > 0 Then
+                    Dim lTempSignal As signalStructure
 
-                'Need the index for the cycle for the lower end of the LC pepak centroid.
-                lTempSignal = mPept.lowerLCpeakProfile.Item(lCentroidMScycleLowerBound)
-                Dim lCycLowerPeakLimit As Integer = lTempSignal.tagValue2
+                    'Need the index for the cycle for the lower end of the LC pepak centroid.
+                    lTempSignal = mPept.lowerLCpeakProfile.Item(lCentroidMScycleLowerBound)
+                    Dim lCycLowerPeakLimit As Integer = lTempSignal.tagValue2
 
-                'Need the index for the cycle for the higher end of the LC pepak centroid.
-                lTempSignal = mPept.lowerLCpeakProfile.Item(lCenroidMScycleUpperBound)
-                Dim lCycUpperPeakLimit As Integer = lTempSignal.tagValue2
+                    'Need the index for the cycle for the higher end of the LC pepak centroid.
+                    lTempSignal = mPept.lowerLCpeakProfile.Item(lCenroidMScycleUpperBound)
+                    Dim lCycUpperPeakLimit As Integer = lTempSignal.tagValue2
 
-                mLCwindowStartCycle = lCycLowerPeakLimit
-                mLCwindowEndCycle = lCycUpperPeakLimit
+                    mLCwindowStartCycle = lCycLowerPeakLimit
+                    mLCwindowEndCycle = lCycUpperPeakLimit
 
-                'Take the value for the cycle from the LC profile, as we want to remember
-                'the scan that has the max intensity.
-                lTempSignal = mPept.lowerLCpeakProfile.Item(lResultMaxIndex)
-                Dim lCycleWithLCMaxInt As Integer = lTempSignal.tagValue2
+                    'Take the value for the cycle from the LC profile, as we want to remember
+                    'the scan that has the max intensity.
+                    lTempSignal = mPept.lowerLCpeakProfile.Item(lResultMaxIndex)
+                    Dim lCycleWithLCMaxInt As Integer = lTempSignal.tagValue2
 
-                mPept.LCMaxCycle = lCycleWithLCMaxInt
+                    mPept.LCMaxCycle = lCycleWithLCMaxInt
+                End If
 
             Else
             End If

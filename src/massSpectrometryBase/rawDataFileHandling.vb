@@ -242,7 +242,7 @@ Public MustInherit Class rawDataFileHandling
         Return result
     End Function
 
-    Private Sub spectraRange(ByVal aRentionTimeRange As retentionTimeRangeStructure, ByRef anOutStartSpectrum As spectrumSpecStructure, ByRef anOutEndSpectrum As spectrumSpecStructure, ByVal aSpectrumSetDescription As setEnum)
+    Private Sub spectraRange(ByVal aRentionTimeRange As retentionTimeRangeStructure, ByRef anOutStartSpectrum As spectrumSpecStructure, ByRef anOutEndSpectrum As spectrumSpecStructure, ByRef aSpectrumSetDescription As setEnum)
         Dim range As spectrumRangeStructure = getSpectrumRange()
 
         '===Identify the spectras within specified m_StartTime-m_EndTime.=======================
@@ -262,10 +262,10 @@ Public MustInherit Class rawDataFileHandling
         anOutStartSpectrum.spectrumNumber = startSpectrumNumber_working + 1
 
         ' Mirrors the downward walk. It steps up from one before the middle until a spectrum lies
-        ' after the window end or range.endSpectrum is reached, so subtracting 1 gives the last
-        ' spectrum inside it.
+        ' after the window end or it is one past range.endSpectrum, so subtracting 1 gives the
+        ' last spectrum inside it.
         endSpectrumNumber_working = middleSpectrumNumber - 1
-        Do While Me.derived_SpectrumNumber2RetentionTime(endSpectrumNumber_working) <= aRentionTimeRange.endTime_secs AndAlso endSpectrumNumber_working < range.endSpectrum
+        Do While Me.derived_SpectrumNumber2RetentionTime(endSpectrumNumber_working) <= aRentionTimeRange.endTime_secs AndAlso endSpectrumNumber_working <= range.endSpectrum
             endSpectrumNumber_working = endSpectrumNumber_working + 1
         Loop
         anOutEndSpectrum.spectrumNumber = endSpectrumNumber_working - 1

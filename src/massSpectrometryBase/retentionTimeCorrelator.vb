@@ -147,9 +147,9 @@ Public NotInheritable Class retentionTimeCorrelator
             End If
             Dim cx As Integer = i
             If curCoor.useForCorrelation = False Then
-                cx = -cx
+                cx = -cx - 1
             End If
-            ' The cell stores the hit's list index, negated when the hit is not used for
+            ' The cell stores the hit's list index, or -1 minus it when the hit is not used for
             ' correlation, so a cell >= 0 is a correlation hit. Index 0 cannot be told apart from
             ' an unwritten cell, which is why the first entry's coordinate is exempted below. If
             ' two hits share a coordinate, the later one is kept.
@@ -197,8 +197,8 @@ Public NotInheritable Class retentionTimeCorrelator
             Dim i1 As Integer = 18
             Exit Sub
         End If
-        ' The sign only marks correlation use; the absolute value is the list index.
-        If pepX < 0 Then pepX = -pepX
+        ' The sign only marks correlation use; -1 minus a negative cell is the list index.
+        If pepX < 0 Then pepX = -pepX - 1
         Dim pepToClone As MolecularSharedStructures.PeptideHitStructure
         pepToClone = CType(anInPeptideList.Item(pepX), MolecularSharedStructures.PeptideHitStructure)
         Trace.Assert(pepToClone.badPeakReason IsNot Nothing, "FENRENOR ASSERT. .badPeakReason is Nothing....")
@@ -215,7 +215,7 @@ Public NotInheritable Class retentionTimeCorrelator
             If cloneFromX = NOPEPTIDE_CODE Then
                 Dim i1 As Integer = 19
             Else
-                If cloneFromX < 0 Then cloneFromX = -cloneFromX
+                If cloneFromX < 0 Then cloneFromX = -cloneFromX - 1
                 Dim toClonePepCloneFrom As MolecularSharedStructures.PeptideHitStructure
                 toClonePepCloneFrom = CType(anInPeptideList.Item(cloneFromX), MolecularSharedStructures.PeptideHitStructure)
                 Dim toCloneFrom_lowerMZuncalib As Double = (toClonePepCloneFrom.lowerMZuncalib - 1.0072627) *
@@ -884,7 +884,8 @@ Public NotInheritable Class retentionTimeCorrelator
                     mExtraPeptidesList.Add(curPepHit)
                     Dim curMapCoor As mapCoordinatesStruct
                     ' Each extra hit gets its own column holding only its one file. Because
-                    ' useForCorrelation is False, it is stored negated in mExtra2D_array.
+                    ' useForCorrelation is False, it is stored as -1 minus its index in
+                    ' mExtra2D_array.
                     curMapCoor.uniquePeptideIndex = mExtraPeptidesIndexCounter
                     curMapCoor.rawFileIDindex = CType(mRawFile2IndexHash.Item(extraPepAndFile.corr_rawFileId), Integer)
                     curMapCoor.useForCorrelation = False
