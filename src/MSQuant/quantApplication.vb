@@ -2,8 +2,8 @@ Imports System.Runtime.Serialization.Formatters.Soap
 Imports System.IO
 Imports System.Runtime.Serialization
 Imports System.Xml
-Imports MSQuant.massSpectrometryBase
-Imports MSQuant.massSpectrometryBase.QuantitationModes
+Imports massSpectrometryBase
+Imports massSpectrometryBase.QuantitationModes
 
 Namespace MSQuant
 ''' <summary>
@@ -119,13 +119,11 @@ Public Class quantApplication
                 toReturn.Append(thePept.neutralMScentroidForLCMax & vbTab)
                 System.Diagnostics.Trace.Assert(Not (thePept.badPeakReason Is Nothing), "FENRENOR ASSERT. thePept.badPeakReason is Nothing....")
                 ' "Bad peak" is the inverse of goodMSpeak: TRUE when the peak is not good.
-                Dim ascent As String = "TRUE"
+                Dim badPeakText As String = "TRUE"
                 If thePept.goodMSpeak Then
-                    ascent = "FALSE"
-                Else
-                    Dim ehh As Integer = 3
+                    badPeakText = "FALSE"
                 End If
-                toReturn.Append(ascent & vbTab)
+                toReturn.Append(badPeakText & vbTab)
                 toReturn.Append(thePept.badPeakReason & vbTab)
                 toReturn.Append(thePept.stableEvenHigherIsotopeRatio & vbTab)
                 toReturn.Append(thePept.stableEvenHigherIsotopeRatioStDev & vbTab)
@@ -144,13 +142,11 @@ Public Class quantApplication
                 toReturn.Append(thePept.calculatedMassNoMods & vbTab)
                 toReturn.Append(thePept.AASequencePlusMods & vbTab)
                 toReturn.Append(thePept.uncalibratedMSCentroidMass & vbTab)
-                Dim se As String = "FALSE"
+                Dim verifiedText As String = "FALSE"
                 If thePept.verified Then
-                    se = "TRUE"
-                Else
-                    Dim ehh As Integer = 4
+                    verifiedText = "TRUE"
                 End If
-                toReturn.Append(se & vbTab)
+                toReturn.Append(verifiedText & vbTab)
                 toReturn.Append(thePept.calibratedMSCentroidMass & vbTab)
 
                 toReturn.Append(vbCrLf)
@@ -202,11 +198,8 @@ Public Class quantApplication
     ''' </summary>
     Public Shared Sub createAndInitRawFileObject(ByVal aRawFileType As rawFileModeEnum, ByRef aRawFiles() As fileSpecStruct, ByRef aNewRawFileObject As rawDataFileHandling, ByVal aSampleNumberInRawFile As Integer)
 
-        If aNewRawFileObject Is Nothing Then
-            Dim ehh As Integer = 52
-        Else
+        If aNewRawFileObject IsNot Nothing Then
             aNewRawFileObject.doCleanUp()
-            Dim ehh As Integer = 51
         End If
 
         If aRawFileType = rawFileModeEnum.enumAnalyst Then
@@ -284,9 +277,9 @@ Public Class quantApplication
     ''' contents replace them completely, with no merge. If it does not exist, the defaults are
     ''' written to it and used.
     ''' </summary>
-    Public Sub loadQuantitationDefinitions(ByVal aFileName3 As String)
+    Public Sub loadQuantitationDefinitions(ByVal aFileName As String)
 
-        mQuantitationDefinitionsFileName = MSQFullPath(aFileName3)
+        mQuantitationDefinitionsFileName = MSQFullPath(aFileName)
 
         System.Diagnostics.Trace.Assert(isFullPathFileName(mQuantitationDefinitionsFileName), "FENRENOR ASSERT. Options file is not a full path name: " & mQuantitationDefinitionsFileName)
         Dim qdef As New MolecularSharedStructures.fullQuantDefinitionsStructure
@@ -333,10 +326,10 @@ Public Class quantApplication
     ''' Order matters: defaults first, then the file or default XML, then each field found overrides
     ''' its default. Absent or unreadable fields keep the default value.
     ''' </summary>
-    Public Sub loadOptions(ByVal aFileName2 As String, ByRef anOutOptions As OptionsStruct2)
+    Public Sub loadOptions(ByVal aFileName As String, ByRef anOutOptions As OptionsStruct2)
         Dim useDefaultValues As Boolean
 
-        mMSQOptionsFileName_FullPath = MSQFullPath(aFileName2)
+        mMSQOptionsFileName_FullPath = MSQFullPath(aFileName)
 
         System.Diagnostics.Trace.Assert(isFullPathFileName(mMSQOptionsFileName_FullPath), "FENRENOR ASSERT. Options file is not a full path name: " & mMSQOptionsFileName_FullPath)
 
@@ -386,19 +379,16 @@ Public Class quantApplication
             End Select
         Catch ex As Exception
             MsgBox("Could load settings from options file " & mMSQOptionsFileName_FullPath & ". Using default values instead." & vbCrLf & vbCrLf & "Some details, exception: " & ex.Message & "..........")
-            Dim hej As XmlNode
             ' Rebuilds mOptionsDOM and its namespace manager so that PersistOptionsSettings below
             ' has a document to write into. The name is relative, so File.Exists looks in the
             ' current directory; if no such file is there, the default XML is used.
-            hej = optionsFileLoad("xyz921.xml", "MascotParserOptionsStruct2", 1200, anInDefaultXML, anInNamespaceSpecificationForStructure, mOptionsDOM, mOptionsNsManager)
+            optionsFileLoad("xyz921.xml", "MascotParserOptionsStruct2", 1200, anInDefaultXML, anInNamespaceSpecificationForStructure, mOptionsDOM, mOptionsNsManager)
             useDefaultValues = True
         End Try
 
         ' Writing here creates the file on first run, or completes a file that lacked scoreA.
         If useDefaultValues Then
             PersistOptionsSettings()
-        Else
-            Dim ehh As Integer = 9
         End If
 
         anOutOptions = mOptions
@@ -513,12 +503,9 @@ Public Class quantApplication
     ''' useAbsoluteMassWindowForXIC and MSpeakThresholdPercentageForXIC always come from
     ''' defaultMiscSettings.
     ''' </summary>
-    Public Sub loadMiscSettings(ByVal aFileName4 As String)
+    Public Sub loadMiscSettings(ByVal aFileName As String)
 
-        Dim appType As Integer
-        appType = 3
-
-        mMiscOptionsFileName_FullPath = MSQFullPath(aFileName4)
+        mMiscOptionsFileName_FullPath = MSQFullPath(aFileName)
 
         System.Diagnostics.Trace.Assert(isFullPathFileName(mMiscOptionsFileName_FullPath), "FENRENOR ASSERT. Options file is not a full path name: " & mMiscOptionsFileName_FullPath)
 
@@ -537,15 +524,12 @@ Public Class quantApplication
 
             If useDefaultValues Then
                 PersistMiscSettings()
-            Else
-                Dim ehh As Integer = 9
             End If
         Catch ex As Exception
             MsgBox("Could load settings from options file " & mMiscOptionsFileName_FullPath & ". Using default values instead." & vbCrLf & vbCrLf & "Some details, exception: " & ex.Message & "..........")
-            Dim hej As XmlNode
             ' Same rebuild as in loadOptions, so that PersistMiscSettings has a misc settings DOM
             ' to write into.
-            hej = optionsFileLoad("xyz921.xml", "miscSettingsStructure", 600, anInDefaultXML, anInNamespaceSpecificationForStructure, mMiscSettingsDOM, mMiscSettingsNsManager)
+            optionsFileLoad("xyz921.xml", "miscSettingsStructure", 600, anInDefaultXML, anInNamespaceSpecificationForStructure, mMiscSettingsDOM, mMiscSettingsNsManager)
         End Try
 
     End Sub
@@ -577,17 +561,17 @@ Public Class quantApplication
         Dim containerHandle As XmlNode = aSettingsDOM.SelectSingleNode(aContainerToInsertInSpec, anInNameSpaceManager)
         System.Diagnostics.Trace.Assert(Not containerHandle Is Nothing, "FENRENOR ASSERT. containerHandle is Nothing. In insertOrOverwriteSetting().")
 
-        Dim toReplace As XmlElement, prevbeli As XmlNode
+        Dim toReplace As XmlElement, oldElement As XmlNode
         ' An unprefixed name in XPath matches only elements with no namespace. That is the same
         ' kind of element CreateElement(aFieldName) makes below, so written fields are found again
         ' on the next load.
-        prevbeli = containerHandle.SelectSingleNode(aFieldName, anInNameSpaceManager)
+        oldElement = containerHandle.SelectSingleNode(aFieldName, anInNameSpaceManager)
         toReplace = aSettingsDOM.CreateElement(aFieldName)
         toReplace.InnerText = aValue
-        If prevbeli Is Nothing Then
+        If oldElement Is Nothing Then
             containerHandle.AppendChild(toReplace)
         Else
-            containerHandle.ReplaceChild(toReplace, prevbeli)
+            containerHandle.ReplaceChild(toReplace, oldElement)
         End If
 
     End Sub
@@ -600,9 +584,7 @@ Public Class quantApplication
     Private Sub extractDoubleFromXmlNode(ByRef anInStruHandle As XmlNode, ByRef anInNsManager As XmlNamespaceManager, ByVal aFieldName As String, ByRef anOutDouble As Double)
 
         Dim node As XmlNode = anInStruHandle.SelectSingleNode(aFieldName, anInNsManager)
-        If node Is Nothing Then
-            Dim ehh As Integer = 8
-        Else
+        If node IsNot Nothing Then
             Dim theString As String = node.InnerText
             anOutDouble = CDbl(theString)
         End If
@@ -616,9 +598,7 @@ Public Class quantApplication
     Private Sub extractIntegerFromXmlNode(ByRef anInStruHandle As XmlNode, ByRef anInNsManager As XmlNamespaceManager, ByVal aFieldName As String, ByRef anOutInteger As Integer)
 
         Dim node As XmlNode = anInStruHandle.SelectSingleNode(aFieldName, anInNsManager)
-        If node Is Nothing Then
-            Dim ehh As Integer = 9
-        Else
+        If node IsNot Nothing Then
             Dim theString As String = node.InnerText
             anOutInteger = CInt(theString)
         End If
@@ -632,16 +612,9 @@ Public Class quantApplication
     Private Sub extractBooleanFromXmlNode(ByRef anInStruHandle As XmlNode, ByRef anInNsManager As XmlNamespaceManager, ByVal aFieldName As String, ByRef anOutBoolean As Boolean)
 
         Dim node As XmlNode = anInStruHandle.SelectSingleNode(aFieldName, anInNsManager)
-        If node Is Nothing Then
-            Dim ehh As Integer = 9
-        Else
+        If node IsNot Nothing Then
             Dim theString As String = node.InnerText
             anOutBoolean = CBool(theString)
-            If anOutBoolean Then
-                Dim ehh As Integer = 10
-            Else
-                Dim ehh As Integer = 11
-            End If
         End If
 
     End Sub
@@ -649,9 +622,7 @@ Public Class quantApplication
     Private Sub extractStringFromXmlNode(ByRef anInStruHandle As XmlNode, ByRef anInNsManager As XmlNamespaceManager, ByVal aFieldName As String, ByRef anOutString As String)
 
         Dim node As XmlNode = anInStruHandle.SelectSingleNode(aFieldName, anInNsManager)
-        If node Is Nothing Then
-            Dim ehh As Integer = 9
-        Else
+        If node IsNot Nothing Then
             Dim theString As String = node.InnerText
             anOutString = theString
         End If
@@ -734,10 +705,9 @@ Public Class quantApplication
         Try
             toReturn = theDoc.SelectSingleNode(xPathSpec, anOutNameSpaceManager)
             System.Diagnostics.Trace.Assert(Not (toReturn Is Nothing), "FENRENOR ASSERT. toReturn is Nothing. In optionsFileLoad(). anInNamespaceSpecificationForStructure: " & anInNamespaceSpecificationForStructure & vbCrLf & "aFileName: " & aFileName & vbCrLf & "anInDefaultXML: " & anInDefaultXML & vbCrLf & "")
-            Dim doesRae As Integer = 4
         Catch e As Exception
-            Dim premRäegel As String = "Error when using XPath specification '" & xPathSpec & "': " & e.ToString()
-            MsgBox(premRäegel)
+            Dim errorMessage As String = "Error when using XPath specification '" & xPathSpec & "': " & e.ToString()
+            MsgBox(errorMessage)
             ' Returns Nothing and leaves anOutDOMdocument as it was. Callers dereference the
             ' result inside their own Try blocks.
             Exit Function
@@ -842,9 +812,9 @@ Public Class quantApplication
 
     End Sub
 
-    Public Sub loadCorrSettings(ByVal aFileName5 As String, ByRef anOutCorrelationSettings As correlationSettingsStructure)
+    Public Sub loadCorrSettings(ByVal aFileName As String, ByRef anOutCorrelationSettings As correlationSettingsStructure)
 
-        mCorrelationSettingsFileName_FullPath = MSQFullPath(aFileName5)
+        mCorrelationSettingsFileName_FullPath = MSQFullPath(aFileName)
 
         System.Diagnostics.Trace.Assert(isFullPathFileName(mCorrelationSettingsFileName_FullPath), "FENRENOR ASSERT. Options file is not a full path name: " & mCorrelationSettingsFileName_FullPath)
         defaultCorrSettings(mCorrSettings)
@@ -873,17 +843,14 @@ Public Class quantApplication
             extractDoubleFromXmlNode(toReturn, mCorrelationSettingsNsManager, "rightLCwindowSecs", mCorrSettings.rightLCwindowSecs)
         Catch ex As Exception
             MsgBox("Could load settings from options file " & mCorrelationSettingsFileName_FullPath & ". Using default values instead." & vbCrLf & vbCrLf & "Some details, exception: " & ex.Message & "..........")
-            Dim hej As XmlNode
             ' Same rebuild as in loadOptions, so that PersistCorrSettings has a correlation DOM to
             ' write into.
-            hej = optionsFileLoad("xyz921.xml", "correlationSettingsStructure", 1200, anInDefaultXML, anInNamespaceSpecificationForStructure, mCorrelationSettingsDOM, mCorrelationSettingsNsManager)
+            optionsFileLoad("xyz921.xml", "correlationSettingsStructure", 1200, anInDefaultXML, anInNamespaceSpecificationForStructure, mCorrelationSettingsDOM, mCorrelationSettingsNsManager)
             useDefaultValues = True
         End Try
 
         If useDefaultValues Or Not System.IO.File.Exists(mCorrelationSettingsFileName_FullPath) Then
             PersistCorrSettings()
-        Else
-            Dim ehh As Integer = 9
         End If
 
         anOutCorrelationSettings = mCorrSettings
