@@ -48,7 +48,7 @@ Namespace massSpectrometryBase
         End Structure
 
         Private Structure LCProfileDescriptorStructure
-            Dim maxSigal As signalStructure
+            Dim maxSignal As signalStructure
         End Structure
 
         Private Structure LCPeakInfoStructure
@@ -181,8 +181,6 @@ Namespace massSpectrometryBase
                         lNewSignal.quantResult = lCurrEvenHigher
                         mPept.evenHigherLCpeakProfile.Add(lNewSignal)
 
-                    Else
-                        Dim lTempInt As Integer = 72
                     End If
 
                 End If
@@ -194,8 +192,6 @@ Namespace massSpectrometryBase
 
             If lJobNotFinished = False Then
 
-                Dim lFirstMScyleIndex As Integer = mStartCycle
-
                 Dim lNumberOfLCpoints As Integer = mPept.lowerLCpeakProfile.Count
 
                 Dim lResultX As Double
@@ -205,19 +201,13 @@ Namespace massSpectrometryBase
                 Dim lResultMaxIndex As Integer
 
                 Dim lCentroidMScycleLowerBound As Integer
-                Dim lCenroidMScycleUpperBound As Integer
+                Dim lCentroidMScycleUpperBound As Integer
 
                 Dim lTimeDifference As Double 'Time difference between the detected LC event and the MS2 value from Mascot.
                 Dim lTimeDifferenceAbsolute As Double 'Absolute time difference between the detected LC event and the MS2 value from Mascot.
 
-                'Check for the unlikely stuff.
-                If lNumberOfLCpoints = 0 Or lNumberOfLCpoints = 1 Then
-                    Dim lDummy As Integer = 6
-                Else
-
-                    If mPept.AASequence = "ARQLEEELR" Then
-                        Dim dummy As Integer = 54
-                    End If
+                ' Peaks are sought only in a profile of two or more points.
+                If lNumberOfLCpoints > 1 Then
                     findLCProfileProperties(mPept.lowerLCpeakProfile, mLCProfileProperties)
 
                     mLCPeakCandidates = New ArrayList
@@ -229,7 +219,7 @@ Namespace massSpectrometryBase
                         ALLEZAPutility.FENRENORInputOutput.pushToFile("C:\_LCpeakDump_" & mPept.AASequence & "_" & mPept.charge & "_" & mPept.rawFileID & ".txt", mStr)
                     End If
 
-                    Call findBestLCpeak(lResultX, lCentroidMScycleLowerBound, lCenroidMScycleUpperBound, lResultMaxX, lResultMaxY, lResultMaxIndex)
+                    Call findBestLCpeak(lResultX, lCentroidMScycleLowerBound, lCentroidMScycleUpperBound, lResultMaxX, lResultMaxY, lResultMaxIndex)
 
                     Trace.Assert(mPept.MSMSretentionTimeMinutes > 0.0, "FENRENOR ASSERT: mPept.MSMSretentionTimeMinutes > 0.0")
 
@@ -265,7 +255,7 @@ Namespace massSpectrometryBase
                     Dim lCycLowerPeakLimit As Integer = lTempSignal.tagValue2
 
                     'Need the index for the cycle for the higher end of the LC pepak centroid.
-                    lTempSignal = mPept.lowerLCpeakProfile.Item(lCenroidMScycleUpperBound)
+                    lTempSignal = mPept.lowerLCpeakProfile.Item(lCentroidMScycleUpperBound)
                     Dim lCycUpperPeakLimit As Integer = lTempSignal.tagValue2
 
                     mLCwindowStartCycle = lCycLowerPeakLimit
@@ -279,7 +269,6 @@ Namespace massSpectrometryBase
                     mPept.LCMaxCycle = lCycleWithLCMaxInt
                 End If
 
-            Else
             End If
 
 
@@ -314,10 +303,8 @@ Namespace massSpectrometryBase
                 ' 210000 and whose identification is more than 7.5 ppm from the Mascot mass. For
                 ' example, 1000.0075 against 1000.0 is 7.5 ppm. The text accumulates in mStr and
                 ' doChunkLCPeakFind writes it to a file. The dump does not affect peak finding.
-                If mLCProfileProperties.maxSigal.Ysig > 210000 Then
+                If mLCProfileProperties.maxSignal.Ysig > 210000 Then
                     lPeakProfileFlag = True
-                Else
-                    Dim lTempInt As Integer = 21
                 End If
 
                 If aSearchLevel > 0 Then
@@ -325,11 +312,8 @@ Namespace massSpectrometryBase
                 Else
                     Dim lDeltaMass As Double = mPept.calibratedMeasuredMass - mPept.MascotCalculatedMW
                     Dim lDeltaMassRelative As Double = 1000000.0 * lDeltaMass / mPept.MascotCalculatedMW
-                    If Math.Abs(lDeltaMassRelative) > 7.5 Then
-                        Dim lTempInt As Integer = 20
-                    Else
+                    If Math.Abs(lDeltaMassRelative) <= 7.5 Then
                         lPeakProfileFlag = False
-                        Dim lTempInt As Integer = 3
                     End If
 
                 End If
@@ -369,13 +353,13 @@ Namespace massSpectrometryBase
                 Dim lPeakXcentroid As Double
                 Dim lPeakWindowStart As Integer
                 Dim lPeakWindowEnd As Integer
-                Dim lStartOfLoweregPeakPosition As Integer
+                Dim lStartOfLoweredPeakPosition As Integer
 
                 Dim lMaxX As Double
                 Dim lMaxY As Double
                 Dim lMaxIndex As Integer
 
-                signalModule.signal.findSignalPeak(anInSignal, anStartIndex, anEndIndex, lPeakXcentroid, lBackgroundLengthAverage, lBackgroundLength, lStartOfLoweregPeakPosition, lPeakWindowStart, lPeakWindowEnd, lMaxX, lMaxY, lMaxIndex, lSignalBackground)
+                signalModule.signal.findSignalPeak(anInSignal, anStartIndex, anEndIndex, lPeakXcentroid, lBackgroundLengthAverage, lBackgroundLength, lStartOfLoweredPeakPosition, lPeakWindowStart, lPeakWindowEnd, lMaxX, lMaxY, lMaxIndex, lSignalBackground)
 
                 Dim lCurrentLCpeakProperties As LCPeakInfoStructure
 
@@ -391,19 +375,15 @@ Namespace massSpectrometryBase
 
                 lAbsRelError = Math.Abs(lRelError)
 
-                Dim ldenomitator As Double
+                Dim lDenominator As Double
                 Dim lSignalToBackgroundRatio As Double
-                ldenomitator = lSignalBackground
+                lDenominator = lSignalBackground
                 ' Clamping to at least 1 avoids dividing by zero or by a tiny background. For
                 ' example, a maximum of 5000 over a background of 0.2 gives 5000, not 25000.
-                If ldenomitator < 1.0 Then
-                    ldenomitator = 1.0
+                If lDenominator < 1.0 Then
+                    lDenominator = 1.0
                 End If
-                lSignalToBackgroundRatio = lMaxY / ldenomitator
-
-                If lSignalToBackgroundRatio < 3.0 Then
-                    Dim lTempInt As Integer = 8
-                End If
+                lSignalToBackgroundRatio = lMaxY / lDenominator
 
                 lCurrentLCpeakProperties.maxIntensity = lMaxY
                 lCurrentLCpeakProperties.calibratedNeutralMass = lNeutralMass
@@ -441,10 +421,6 @@ Namespace massSpectrometryBase
 
         Private Sub findBestLCpeak(ByRef anOutSignalPeakXCentroid As Double, ByRef anOutSignalPeakWindowStart As Integer, ByRef anOutSignalPeakWindowEnd As Integer, ByRef anOutSignalMaxX As Double, ByRef anOutSignalMaxY As Double, ByRef anOutSignalMaxIndex As Integer)
 
-            If mPept.AASequence = "DLLFRDDTVCLAK" And mPept.charge = 2 Then
-                Dim lDemo As Integer = 80
-            End If
-
             ' After this sort, candidates are visited from largest to smallest ppm error, so each
             ' strictly smaller error in the loop below becomes the new minimum. The order in which
             ' findTheLCPeaks found the peaks plays no further part.
@@ -458,11 +434,11 @@ Namespace massSpectrometryBase
 
             Dim lCurrLCpeakInfo As LCPeakInfoStructure
             Dim lMaxIntensityFound As Double = -1000000000.0
-            Dim lCurrIntenity As Double
+            Dim lCurrIntensity As Double
             For Each lCurrLCpeakInfo In mLCPeakCandidates
-                lCurrIntenity = lCurrLCpeakInfo.maxIntensity
-                If lCurrIntenity > lMaxIntensityFound Then
-                    lMaxIntensityFound = lCurrIntenity
+                lCurrIntensity = lCurrLCpeakInfo.maxIntensity
+                If lCurrIntensity > lMaxIntensityFound Then
+                    lMaxIntensityFound = lCurrIntensity
                 End If
             Next
 
@@ -503,16 +479,7 @@ Namespace massSpectrometryBase
                         If lCurrIntensityFraction > 0.2 Then
                             lGoodPeakWasDetected = True
                             lBestPeakCounter = lCurrPeakCounter
-
-                            If lCurrIntensityFraction < 0.999 Then
-                                Dim lSequenceForDebugging As String = mPept.AASequence
-                            End If
-                        Else
-                            Dim lTempInt As Integer = 12
                         End If
-                    Else
-                        'Not. Keep going with the loop.
-                        Dim lDebugging As Integer = 7
                     End If
                 End If
 
@@ -588,12 +555,6 @@ Namespace massSpectrometryBase
 
             ' With no points, anOutAnyResult is False and the intensity and area are both 0.
             anOutAnyResult = lNumberOfMSpointsInSummedMS > 0
-
-            If anOutAnyResult Then
-                Dim dummy1 As Integer = 8
-            Else
-                Dim dummy2 As Integer = 7
-            End If
 
             Trace.Assert(lDataPointsInfo.maxY >= 0.0, "FENRENOR ASSERT. dataPointsInfo.maxY >= 0.0. Value is " & lDataPointsInfo.maxY & ". In GetIntegratedPeakIntensityAtMass().")
             Dim lMaxSignal As Double = lDataPointsInfo.maxY
@@ -750,8 +711,7 @@ Namespace massSpectrometryBase
                 aValidResult = False
             End If
 
-            Const lProtonMass As Double = 1.0072627
-            Dim lMProton As Double = lPept.charge * lProtonMass
+            Dim lMProton As Double = lPept.charge * PROTON_MASS
 
             Trace.Assert(aLowerQuantResult.centroidMZ > 0.0, "FENRENOR ASSERT. aLowerQuantResult.centroidMZ > 0.0. Value: " & aLowerQuantResult.centroidMZ)
             Trace.Assert(aHigherQuantResult.centroidMZ > 0.0, "FENRENOR ASSERT. aHigherQuantResult.centroidMZ > 0.0. Value: " & aHigherQuantResult.centroidMZ)
@@ -851,8 +811,6 @@ Namespace massSpectrometryBase
                         ' In mode 1 both modifications label the same channel, so their residue
                         ' letters are joined; for example, "K" and "R" give "KR".
                         lAAfilter &= lSecondQuantModification.AA
-                    Else
-                        Dim lDummy As Integer = 9
                     End If
 
                     aQuantValues.AAfilter = lAAfilter
@@ -939,10 +897,6 @@ Namespace massSpectrometryBase
 
             anInOutPept.AAsMatchingTheFilter = lNumberOfRelevantPeptideAAs
 
-            If lNumberOfRelevantPeptideAAs > 0 Then
-                Dim lDummy As Integer = 0
-            End If
-
             Dim lModCount As Integer = 0
             Dim lAdjustMZuncalibFlag As Integer = 0
             Dim lPepModList As ArrayList
@@ -970,21 +924,7 @@ Namespace massSpectrometryBase
                         If (anInQuantModeStruct.secondModID) > 0 Then
                             Dim lSecondModCount As Integer = findCountForModification(lPepModList, lSecondModIndex)
 
-                            If (lModCount > 0) Then
-                                Dim lDummy As Integer = 5
-                            End If
-
-                            If (lSecondModCount > 0) Then
-                                Dim lDummy As Integer = 6
-                            End If
-
-                            If (lModCount > 0 AndAlso lSecondModCount > 0) Then
-                                Dim lDummy As Integer = 7
-                            End If
-
                             lModCount += lSecondModCount
-                        Else
-                            Dim lDummy As Integer = 8
                         End If
 
                         If lModCount > 0 Then
@@ -1059,11 +999,7 @@ Namespace massSpectrometryBase
                 If Not lTestsForNonMatchingAAs Then
                     If Not anInQuantModeStruct.numberOfMods = 0 Then
                         lWriteNearestIntFlag = True
-                    Else
-                        Dim lDummy As Integer = 80
                     End If
-                Else
-                    Dim lDummy As Integer = 8
                 End If
 
                 If lWriteNearestIntFlag Then
@@ -1092,7 +1028,7 @@ Namespace massSpectrometryBase
             For Each lCurrSignal In anInSignal
                 If lCurrSignal.Ysig > lCurrMaxValue Then
                     lCurrMaxValue = lCurrSignal.Ysig
-                    anOutLCProfileDescriptor.maxSigal = lCurrSignal
+                    anOutLCProfileDescriptor.maxSignal = lCurrSignal
                 End If
             Next
 
@@ -1125,8 +1061,6 @@ Namespace massSpectrometryBase
                 Else
                     If lPointA.absRelError_PPM > lPointB.absRelError_PPM Then
                         lResult = -1
-                    Else
-                        Dim dummy As Integer = 9
                     End If
                 End If
 
