@@ -43,7 +43,6 @@ Public NotInheritable Class retentionTimeCorrelator
 
     Public Sub New()
         MyBase.New()
-        Dim i As Integer = 3
 
         mPeptideList = New ArrayList
         mPeptideList_mapCoordinates = New ArrayList
@@ -88,8 +87,6 @@ Public NotInheritable Class retentionTimeCorrelator
                 anOutXarray(j) = curCorPoint.xRetentionTimeSecs
                 anOutYarray(j) = curCorPoint.yRetentionTimeSecs
                 j += 1
-            Else
-                Dim i1 As Integer = 81
             End If
         Next
         ' With no non-outlier points, j is 0 and both arrays end up with length 0. Callers check
@@ -122,8 +119,6 @@ Public NotInheritable Class retentionTimeCorrelator
                     aInOutCoorPointList.Item(ind) = curCorPoint
                 End If
                 counter += 1
-            Else
-                Dim i1 As Integer = 43
             End If
         Next
         Dim lastInd As Integer = anInYErrors.Length
@@ -164,9 +159,7 @@ Public NotInheritable Class retentionTimeCorrelator
                 Dim cx As Integer = anOut_m2D_array(curFileIndex, curPepIndex)
                 ' The first list entry has index 0, so its cell must stay 0 rather than become
                 ' NOPEPTIDE_CODE. Any other cell still 0 was never written.
-                If curPepIndex = refCoor.uniquePeptideIndex AndAlso curFileIndex = refCoor.rawFileIDindex Then
-                    Dim i1 As Integer = 89
-                Else
+                If Not (curPepIndex = refCoor.uniquePeptideIndex AndAlso curFileIndex = refCoor.rawFileIDindex) Then
                     If cx = 0 Then
                         anOut_m2D_array(curFileIndex, curPepIndex) = NOPEPTIDE_CODE
 
@@ -189,12 +182,11 @@ Public NotInheritable Class retentionTimeCorrelator
                                   ByRef anInOutAlreadyInsertedHash As Hashtable,
                                   ByRef anInOutPeptidesToBeAdded As ArrayList)
         Dim pepX As Integer = aIn2D_array(aFileID, aPeptIndex)
-        Dim unit_distance As Double = PEPTIDE_UNIT_DISTANCE / 1
+        Dim unit_distance As Double = PEPTIDE_UNIT_DISTANCE
         Dim half_unit_distance As Double = 0.5 * unit_distance
         ' A source cell without a hit gives nothing to clone. For extra columns this means only
         ' the one file that holds the hit clones out.
         If pepX = NOPEPTIDE_CODE Then
-            Dim i1 As Integer = 18
             Exit Sub
         End If
         ' The sign only marks correlation use; -1 minus a negative cell is the list index.
@@ -207,18 +199,16 @@ Public NotInheritable Class retentionTimeCorrelator
             If curFileIndex = aFileID Then Continue For
             ' Neutral mass from the uncalibrated m/z, removing 1.0072627 per charge. Example: m/z
             ' 500.5 at charge 2 gives (500.5 - 1.0072627) * 2 = 998.985 Da.
-            Dim forName_lowerMZuncalib As Double = (pepToClone.lowerMZuncalib - 1.0072627) * pepToClone.charge
+            Dim forName_lowerMZuncalib As Double = (pepToClone.lowerMZuncalib - PROTON_MASS) * pepToClone.charge
             Dim forName_baseMass As Double = pepToClone.calculatedMassNoMods
             Dim removeModificationsIfTheyWereChanged As Boolean = False
             Dim shallInsert As Boolean = True
             Dim cloneFromX As Integer = aIn2D_array(curFileIndex, aPeptIndex)
-            If cloneFromX = NOPEPTIDE_CODE Then
-                Dim i1 As Integer = 19
-            Else
+            If cloneFromX <> NOPEPTIDE_CODE Then
                 If cloneFromX < 0 Then cloneFromX = -cloneFromX - 1
                 Dim toClonePepCloneFrom As MolecularSharedStructures.PeptideHitStructure
                 toClonePepCloneFrom = CType(anInPeptideList.Item(cloneFromX), MolecularSharedStructures.PeptideHitStructure)
-                Dim toCloneFrom_lowerMZuncalib As Double = (toClonePepCloneFrom.lowerMZuncalib - 1.0072627) *
+                Dim toCloneFrom_lowerMZuncalib As Double = (toClonePepCloneFrom.lowerMZuncalib - PROTON_MASS) *
                                                            pepToClone.charge
 
                 Trace.Assert(pepToClone.lowerMZuncalib > 10, "FENRENOR ASSERT. pepToClone.lowerMZuncalib has not been set.")
@@ -236,10 +226,6 @@ Public NotInheritable Class retentionTimeCorrelator
                 Trace.Assert(diffIsoAbs < 100, "FENRENOR ASSERT. diffIsoAbs < 100.0.")
 
 
-                Dim deltaMSMS_massPrecursor_charge_Secondary As Double = pepToClone.higherMZuncalib - pepToClone.lowerMZuncalib
-                If deltaMSMS_massPrecursor_charge_Secondary > 0.5 Then
-                    Dim i1 As Integer = 81
-                End If
                 Dim forTest_PeptChargePrimary As Integer = pepToClone.charge
                 Dim forTest_PeptMH_Primary As Double = forName_lowerMZuncalib
                 Trace.Assert(toClonePepCloneFrom.badPeakReason IsNot Nothing, "FENRENOR ASSERT. badPeakReason is Nothing....")
@@ -253,24 +239,12 @@ Public NotInheritable Class retentionTimeCorrelator
                 ' within 0.2 Da, gets no clone. A target with no hit in this column always gets
                 ' one, unless the key is a duplicate.
                 If chargesEq AndAlso MplusHareWithinTol Then
-                    Dim i1 As Integer = 93
                     shallInsert = False
-                Else
-                    Dim i1 As Integer = 94
                 End If
             End If
             Dim rawFileIDcur As Integer = CType(mRawFile2IndexHash_Reverse.Item(curFileIndex), Integer)
             If shallInsert Then
-                If pepToClone.AASequence = "IMNVIGEPIDERGPIK" Then
-                    If rawFileIDcur = 809 Then
-                        Dim i1 As Integer = 2
-                    End If
-                End If
-
                 Dim diffIsoNoModsItem As Double = forName_lowerMZuncalib - forName_baseMass + half_unit_distance
-                If diffIsoNoModsItem < 0 Then
-                    Dim i1 As Integer = 4
-                End If
                 ' Mass step index for the duplicate key; CType rounds to nearest, with halves to
                 ' even. Equal masses give 0.5 - 0.5 = 0, so index 100. A mass one
                 ' PEPTIDE_UNIT_DISTANCE above the base gives 1.5 - 0.5 = 1, so index 101. The
@@ -328,9 +302,6 @@ Public NotInheritable Class retentionTimeCorrelator
                 ptToBeAddedStru.charge = pepToClone.charge
                 ptToBeAddedStru.goodMSpeak = pepToClone.goodMSpeak
                 ptToBeAddedStru.badPeakReason = pepToClone.badPeakReason
-                If ptToBeAddedStru.badPeakReason Is Nothing Then
-                    Dim i1 As Integer = 3
-                End If
                 ptToBeAddedStru.modHits = pepToClone.modHits
 
                 If removeModificationsIfTheyWereChanged Then
@@ -350,10 +321,6 @@ Public NotInheritable Class retentionTimeCorrelator
     ''' has been passed to updateWithPeptidesFromOneProtein.
     ''' </summary>
     Public Sub ParsingCompleted(ByRef aRawFilesMap() As fileSpecStruct)
-        Const FORFUTUREUSE_OFF_REMOVEOUTLIERS As Boolean = True
-
-        Dim bfx As Boolean = FORFUTUREUSE_OFF_REMOVEOUTLIERS
-
 
         Dim peptAmount As Integer = mPeptideList.Count
         mStats.peptides = peptAmount
@@ -427,7 +394,6 @@ Public NotInheritable Class retentionTimeCorrelator
         Dim xData(numOfPeptPerFile) As Double, yData(numOfPeptPerFile) As Double
         Dim yErrs() As Double
         Dim xDataFinal() As Double, yDataFinal() As Double
-        Dim i1 As Integer
 
         For curFile = 0 To lastFileIDindex
             ReDim xData(numOfPeptPerFile)
@@ -474,10 +440,6 @@ Public NotInheritable Class retentionTimeCorrelator
                                               corrDataPoint.yRetentionTimeSecs & vbTab & _
                                               refPeptide.AASequence & vbTab & refPeptide.MascotScore & vbTab & _
                                               LINEEND
-                        End If
-                        If corrDataPoint.xRetentionTimeSecs > 4686.5 AndAlso _
-                            corrDataPoint.xRetentionTimeSecs < 4686.7 Then
-                            i1 = 9
                         End If
                         pointsK += 1
                     End If
@@ -574,9 +536,9 @@ Public NotInheritable Class retentionTimeCorrelator
                               CType(corrDataPoints_FullSet.Item(corrDataPointInd), _
                               retCorrDataPointStruct)
                                     Dim isOutLier As Boolean = corrDataPoint.isOutLier
-                                    ' bfx is True, so shallCorrelate is set for points flagged as
-                                    ' outliers. A column with any such flag gets no clones below.
-                                    If isOutLier = bfx Then
+                                    ' shallCorrelate is set for points flagged as outliers. A
+                                    ' column with any such flag gets no clones below.
+                                    If isOutLier Then
                                         shallCorrelate(curFile, outlierPeptInd) = True
                                         numOfDeletedPoints += 1
                                     End If
@@ -610,19 +572,12 @@ Public NotInheritable Class retentionTimeCorrelator
                 ' Only columns with no outlier flag in any file get clones.
                 If numOfTrues = 0 Then
                     For curFile = 0 To lastFileIDindex
-                        If shallCorrelate(curFile, curPept) Then
-                            Dim i3 As Integer = 8
-                        Else
-                            Dim i4 As Integer = 9
-                        End If
                         Dim curPeptMapInfo As coorMapcolumnDescriptorStruct
                         curPeptMapInfo = CType(mProteinIndex_array(curPept), coorMapcolumnDescriptorStruct)
                         Dim curProtIndex As Integer = curPeptMapInfo.proteinIndex
                         insertNewPeptides(m2D_array, curFile, curPept, mPeptideList, _
                             lastFileIDindex, curProtIndex, mRetentionTimeCalibrations, alreadyInsertedHash, mPeptidesToBeAdded)
                     Next
-                Else
-                    Dim i5 As Integer = 51
                 End If
             Next
 
@@ -639,7 +594,6 @@ Public NotInheritable Class retentionTimeCorrelator
             Next
 
         End If 'if xyFilledOK
-        Dim i2 As Integer = 7
 
 
         mStats.peptidesToBeAdded = mPeptidesToBeAdded.Count
@@ -682,8 +636,6 @@ Public NotInheritable Class retentionTimeCorrelator
     Public Sub updateWithPeptidesFromOneProtein(ByRef aProtHitStru As MolecularSharedStructures.ProteinHitStructure, _
                                                 ByVal aProteinIndex As Integer, ByVal aPreselectedPeptidesScoreThreshold As Double)
 
-        Const QWERTYconst As Integer = 2
-        Dim i0 As Integer = QWERTYconst
         Dim lastInsertedPeptide As peptideCorrStruct
         Dim prevScore As Double
         Dim lastInsertedEntry As New peptideCorrStruct
@@ -708,8 +660,6 @@ Public NotInheritable Class retentionTimeCorrelator
                 peptCorrStru.charge = pepHit.charge
                 peptCorrStru.mass = pepHit.measuredMW
                 pa.Add(peptCorrStru)
-            Else
-                Dim i2 As Integer = 8
             End If
         Next
         ' Sentinel entry. Its sequence and zero mass differ from every real entry, so reaching it
@@ -747,15 +697,7 @@ Public NotInheritable Class retentionTimeCorrelator
                     Dim curPeptAndFile As peptideCorrStruct
                     curPeptAndFile = CType(pa.Item(spectrumInd), peptideCorrStruct)
                     Dim curRawFileId As Integer = curPeptAndFile.corr_rawFileId
-                    If curPeptAndFile.AAsequence = "EMLQQSK" Then
-
-                        Dim i4 As Integer = QWERTYconst
-                    End If
                     Dim curPepHit As MolecularSharedStructures.PeptideHitStructure
-                    curPepHit = CType(aProtHitStru.pepts.Item(curPeptAndFile.peptIndex), MolecularSharedStructures.PeptideHitStructure)
-                    Dim curScore As Double = curPepHit.MascotScore
-
-                    Dim i2 As Integer = 34
                     Dim rawFileIdForMap As Integer = curRawFileId
                     ' Raw file IDs get dense indices 0, 1, 2... in order of first appearance.
                     ' These indices size the 2D maps, and the reverse hash turns an index back
@@ -790,11 +732,6 @@ Public NotInheritable Class retentionTimeCorrelator
 
                     End If
                 Next 'spectrumInd
-                If rawFileIDbestPep.Count = 1 Then
-                    Dim i1 As Integer = 9
-                End If
-
-                Dim numOfBestPeptides As Integer = rawFileIDbestPep.Count
 
                 Dim bestPepEnumerator As IDictionaryEnumerator = rawFileIDbestPep.GetEnumerator()
                 While bestPepEnumerator.MoveNext()
@@ -802,7 +739,6 @@ Public NotInheritable Class retentionTimeCorrelator
                     curPeptideCharge = CType(bestPepEnumerator.Value, peptideCorrStruct)
                     Dim curCharge As Integer = curPeptideCharge.charge
                     Dim curID As Integer = curPeptideCharge.corr_rawFileId
-                    Dim forTest_CalR As Integer = CType(bestPepEnumerator.Key, Integer)
                     For Each calibCompChargeSecondary As peptideCorrStruct In modInstances
                         ' Of a file's non-best hits, only those at a charge other than the best
                         ' hit's become extra peptides, one per file and charge. The higher score
@@ -819,8 +755,6 @@ Public NotInheritable Class retentionTimeCorrelator
                                 Dim curScore2 As Double = scorePepHit.MascotScore
                                 If curScore2 > prevScore2 Then
                                     modArrayHash.Item(keyChargeId) = calibCompChargeSecondary
-                                Else
-                                    Dim i1 As Integer = 3
                                 End If
 
                             Else
@@ -836,9 +770,6 @@ Public NotInheritable Class retentionTimeCorrelator
                                                  MolecularSharedStructures.PeptideHitStructure)
                     Trace.Assert(curPeptHit.badPeakReason IsNot Nothing, "FENRENOR ASSERT. .badPeakReason is Nothing....")
                     mPeptideList.Add(curPeptHit)
-                    If curPeptHit.AASequence = "CATILLQGK" Then
-                        Dim i4 As Integer = 82
-                    End If
                     Dim curMapCoor As mapCoordinatesStruct
                     curMapCoor.uniquePeptideIndex = mUniquePeptideIndexCounter
                     curMapCoor.rawFileIDindex = CType(mRawFile2IndexHash.Item(curPeptideCharge.corr_rawFileId), Integer)
@@ -907,7 +838,6 @@ Public NotInheritable Class retentionTimeCorrelator
 
         Next 'For peptIndex = 0
 
-        Dim peptAmount2 As Integer = mPeptideList.Count
         Trace.Assert(mPeptideList.Count = mPeptideList_mapCoordinates.Count, "FENRENOR ASSERT. <message>.")
 
     End Sub
