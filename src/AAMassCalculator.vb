@@ -61,11 +61,11 @@ Public Class AAMassCalculator
             mMetMod = Value
             Select Case Value
                 Case MetModEnum.normal
-                    mMassArray(Asc("M")) = 131.04049
+                    mMassArray(Asc("M")) = MET_MONO_MASS_NORMAL
                 Case MetModEnum.MethOx
                     ' Oxidation adds one oxygen: 131.04049 + 15.99491463 = 147.03540463, which
                     ' equals MET_OX_MONO_MASS.
-                    mMassArray(Asc("M")) = 131.04049 + MET_OX_MONO_DIFF
+                    mMassArray(Asc("M")) = MET_MONO_MASS_NORMAL + MET_OX_MONO_DIFF
 
                 Case Else
                     Trace.Assert(False, "Used an unknown Met modification. Select Case never fall-through.")
@@ -127,10 +127,10 @@ Public Class AAMassCalculator
             mArgMod = Value
             Select Case Value
                 Case ArgModEnum.normal
-                    mMassArray(Asc("R")) = 156.10111
+                    mMassArray(Asc("R")) = ARG_MONO_MASS_NORMAL
                 Case ArgModEnum.Arg13C6
                     ' 156.10111 + 6 × 1.003354826 = 162.121238956, which equals ARG_C6_MONO_MASS.
-                    mMassArray(Asc("R")) = 156.10111 + 6 * C12_C13_DIFF
+                    mMassArray(Asc("R")) = ARG_MONO_MASS_NORMAL + 6 * C12_C13_DIFF
 
                 Case Else
                     Trace.Assert(False, "Used an unknown Arg modification. Select Case never fall-through.")
@@ -141,26 +141,26 @@ Public Class AAMassCalculator
 
 #Region "Private Methods"
     Private Sub SetAAMassTable()
-        mMassArray(Asc("A")) = 71.03711
+        mMassArray(Asc("A")) = ALA_MONO_MASS
         mMassArray(Asc("C")) = CYS_CARBAMIDOMETHYL_MONO_MASS
-        mMassArray(Asc("D")) = 115.02694
-        mMassArray(Asc("E")) = 129.04259
-        mMassArray(Asc("F")) = 147.06841
-        mMassArray(Asc("G")) = 57.02146
-        mMassArray(Asc("H")) = 137.05891
-        mMassArray(Asc("I")) = 113.08406
-        mMassArray(Asc("K")) = 128.09496
+        mMassArray(Asc("D")) = ASP_MONO_MASS
+        mMassArray(Asc("E")) = GLU_MONO_MASS
+        mMassArray(Asc("F")) = PHE_MONO_MASS
+        mMassArray(Asc("G")) = GLY_MONO_MASS
+        mMassArray(Asc("H")) = HIS_MONO_MASS
+        mMassArray(Asc("I")) = ILE_MONO_MASS
+        mMassArray(Asc("K")) = LYS_MONO_MASS
         mMassArray(Asc("L")) = LEU_MONO_MASS_NORMAL
-        mMassArray(Asc("M")) = 131.04049
-        mMassArray(Asc("N")) = 114.04293
-        mMassArray(Asc("P")) = 97.05276
-        mMassArray(Asc("Q")) = 128.05858
+        mMassArray(Asc("M")) = MET_MONO_MASS_NORMAL
+        mMassArray(Asc("N")) = ASN_MONO_MASS
+        mMassArray(Asc("P")) = PRO_MONO_MASS
+        mMassArray(Asc("Q")) = GLN_MONO_MASS
         mMassArray(Asc("R")) = ARG_MONO_MASS_NORMAL
-        mMassArray(Asc("S")) = 87.03203
-        mMassArray(Asc("T")) = 101.04768
-        mMassArray(Asc("V")) = 99.06841
-        mMassArray(Asc("W")) = 186.07931
-        mMassArray(Asc("Y")) = 163.06333
+        mMassArray(Asc("S")) = SER_MONO_MASS
+        mMassArray(Asc("T")) = THR_MONO_MASS
+        mMassArray(Asc("V")) = VAL_MONO_MASS
+        mMassArray(Asc("W")) = TRP_MONO_MASS
+        mMassArray(Asc("Y")) = TYR_MONO_MASS
 
         ' Letters that are never assigned stay 0 and add nothing in CalcMW. The check confirms
         ' that "B" was left at zero.

@@ -13,7 +13,7 @@ Public Module MMAAConstModule
     Public Const GLN_MONO_MASS As Double = 128.05858
     Public Const GLY_MONO_MASS As Double = 57.02146
     Public Const HIS_MONO_MASS As Double = 137.05891
-    Public Const IIE_MONO_MASS As Double = 113.08406
+    Public Const ILE_MONO_MASS As Double = 113.08406
     ''' <summary>
     ''' Leu and Ile share 113.08406, so mass alone cannot tell them apart.
     ''' </summary>

@@ -146,15 +146,15 @@ Public Class MMaaSequence
         If lLcModStr.IndexOf("cys") >= 0 Then lTakeCysViable = True
         If lTakeCysViable Then ' Cys modification
             If lLcModStr.IndexOf("carbamido") >= 0 Then
-                anOutCysMass = 160.03066
+                anOutCysMass = CYS_CARBAMIDOMETHYL_MONO_MASS
             ElseIf lLcModStr.IndexOf("nocysmod") >= 0 Then
-                anOutCysMass = 103.00919
+                anOutCysMass = CYS_MONO_MASS_NORMAL
             ElseIf lLcModStr.IndexOf("cyshy0") >= 0 Then
                 ' The label is added on top of carbamidomethyl: 293.050404965 + 160.03066 =
                 ' 453.081064965. The D4 case is 297.075511941 + 160.03066 = 457.106171941.
-                anOutCysMass = 453.08106496500005
+                anOutCysMass = CYS_HYS_ALA_D0 + CYS_CARBAMIDOMETHYL_MONO_MASS
             ElseIf lLcModStr.IndexOf("cyshy4") >= 0 Then
-                anOutCysMass = 457.10617194100007
+                anOutCysMass = CYS_HYS_ALA_D4 + CYS_CARBAMIDOMETHYL_MONO_MASS
             Else
                 Trace.Assert(False, "QRS ASSERT. Cysteine modification not explicit!.")
             End If
@@ -170,11 +170,6 @@ Public Class MMaaSequence
         Dim cys_mass As Double
         Dim leu_mass As Double
         Dim met_mass As Double
-        Dim trackLoc As Integer
-
-        If aModStr = "noCysMod" Then
-            trackLoc = 16
-        End If
 
         effectiveMasses(aModStr, arg_mass, leu_mass, met_mass, cys_mass)
 
@@ -192,55 +187,55 @@ Public Class MMaaSequence
 
         ' Neutral mass is the residue sum plus one water. For example, "GG" = 18.010565035 + 2 ×
         ' 57.02146 = 132.053485035.
-        Dim thisMass As Double = 18.010565035 ' add the water
+        Dim thisMass As Double = H2O_MASS_MONO ' add the water
 
         For k = 0 To aAASequence.Length - 1
 
             Select Case aAASequence.Chars(k)
 
                 Case "A"c
-                    thisMass = thisMass + 71.03711
+                    thisMass = thisMass + ALA_MONO_MASS
                 Case "C"c
                     thisMass = thisMass + cys_mass
                 Case "D"c
-                    thisMass = thisMass + 115.02694
+                    thisMass = thisMass + ASP_MONO_MASS
                 Case "E"c
-                    thisMass = thisMass + 129.04259
+                    thisMass = thisMass + GLU_MONO_MASS
                 Case "F"c
-                    thisMass = thisMass + 147.06841
+                    thisMass = thisMass + PHE_MONO_MASS
                 Case "G"c
-                    thisMass = thisMass + 57.02146
+                    thisMass = thisMass + GLY_MONO_MASS
                 Case "H"c
-                    thisMass = thisMass + 137.05891
+                    thisMass = thisMass + HIS_MONO_MASS
                 Case "I"c
-                    thisMass = thisMass + 113.08406
+                    thisMass = thisMass + ILE_MONO_MASS
                 Case "K"c
-                    thisMass = thisMass + 128.09496
+                    thisMass = thisMass + LYS_MONO_MASS
                 Case "L"c
                     thisMass += leu_mass
                 Case "M"c
                     thisMass += met_mass
 
                 Case "N"c
-                    thisMass = thisMass + 114.04293
+                    thisMass = thisMass + ASN_MONO_MASS
                 Case "P"c
-                    thisMass = thisMass + 97.05276
+                    thisMass = thisMass + PRO_MONO_MASS
                 Case "Q"c
-                    thisMass = thisMass + 128.05858
+                    thisMass = thisMass + GLN_MONO_MASS
                 Case "R"c
                     thisMass += arg_mass
 
                 Case "S"c
-                    thisMass = thisMass + 87.03203
+                    thisMass = thisMass + SER_MONO_MASS
                 Case "T"c
-                    thisMass = thisMass + 101.04768
+                    thisMass = thisMass + THR_MONO_MASS
                 Case "V"c
-                    thisMass = thisMass + 99.06841
+                    thisMass = thisMass + VAL_MONO_MASS
                 Case "W"c
-                    thisMass = thisMass + 186.07931
+                    thisMass = thisMass + TRP_MONO_MASS
 
                 Case "Y"c
-                    thisMass = thisMass + 163.06333
+                    thisMass = thisMass + TYR_MONO_MASS
 
                 Case Else
                     ' Unknown characters add nothing, and no exception is thrown.
@@ -267,45 +262,45 @@ Public Class MMaaSequence
         effectiveMasses(aModStr, lArgMass, lLeuMass, lMetMass, lCysMass)
         Select Case aLetter
             Case "A"c
-                lResMass = 71.03711
+                lResMass = ALA_MONO_MASS
             Case "C"c
                 lResMass = lCysMass
             Case "D"c
-                lResMass = 115.02694
+                lResMass = ASP_MONO_MASS
             Case "E"c
-                lResMass = 129.04259
+                lResMass = GLU_MONO_MASS
             Case "F"c
-                lResMass = 147.06841
+                lResMass = PHE_MONO_MASS
             Case "G"c
-                lResMass = 57.02146
+                lResMass = GLY_MONO_MASS
             Case "H"c
-                lResMass = 137.05891
+                lResMass = HIS_MONO_MASS
             Case "I"c
-                lResMass = 113.08406
+                lResMass = ILE_MONO_MASS
             Case "K"c
-                lResMass = 128.09496
+                lResMass = LYS_MONO_MASS
             Case "L"c
                 lResMass = lLeuMass
             Case "M"c
                 lResMass = lMetMass
             Case "N"c
-                lResMass = 114.04293
+                lResMass = ASN_MONO_MASS
             Case "P"c
-                lResMass = 97.05276
+                lResMass = PRO_MONO_MASS
             Case "Q"c
-                lResMass = 128.05858
+                lResMass = GLN_MONO_MASS
             Case "R"c
                 lResMass = lArgMass
             Case "S"c
-                lResMass = 87.03203
+                lResMass = SER_MONO_MASS
             Case "T"c
-                lResMass = 101.04768
+                lResMass = THR_MONO_MASS
             Case "V"c
-                lResMass = 99.06841
+                lResMass = VAL_MONO_MASS
             Case "W"c
-                lResMass = 186.07931
+                lResMass = TRP_MONO_MASS
             Case "Y"c
-                lResMass = 163.06333
+                lResMass = TYR_MONO_MASS
         End Select
 
         Return lResMass
@@ -318,26 +313,26 @@ Public Class MMaaSequence
     ''' </summary>
     Private Shared Function constructMassTable(ByRef anInModificationsList As ArrayList) As Double()
         Dim lResTable(256) As Double
-        lResTable(Asc("A")) = 71.03711
-        lResTable(Asc("C")) = 160.03066 ' untruncated monoistopic mass of cys
-        lResTable(Asc("D")) = 115.02694
-        lResTable(Asc("E")) = 129.04259
-        lResTable(Asc("F")) = 147.06841
-        lResTable(Asc("G")) = 57.02146
-        lResTable(Asc("H")) = 137.05891
-        lResTable(Asc("I")) = 113.08406
-        lResTable(Asc("K")) = 128.09496
-        lResTable(Asc("L")) = 113.08406
-        lResTable(Asc("M")) = 131.04049
-        lResTable(Asc("N")) = 114.04293
-        lResTable(Asc("P")) = 97.05276
-        lResTable(Asc("Q")) = 128.05858
-        lResTable(Asc("R")) = 156.10111
-        lResTable(Asc("S")) = 87.03203
-        lResTable(Asc("T")) = 101.04768
-        lResTable(Asc("V")) = 99.06841
-        lResTable(Asc("W")) = 186.07931
-        lResTable(Asc("Y")) = 163.06333
+        lResTable(Asc("A")) = ALA_MONO_MASS
+        lResTable(Asc("C")) = CYS_CARBAMIDOMETHYL_MONO_MASS ' untruncated monoistopic mass of cys
+        lResTable(Asc("D")) = ASP_MONO_MASS
+        lResTable(Asc("E")) = GLU_MONO_MASS
+        lResTable(Asc("F")) = PHE_MONO_MASS
+        lResTable(Asc("G")) = GLY_MONO_MASS
+        lResTable(Asc("H")) = HIS_MONO_MASS
+        lResTable(Asc("I")) = ILE_MONO_MASS
+        lResTable(Asc("K")) = LYS_MONO_MASS
+        lResTable(Asc("L")) = LEU_MONO_MASS_NORMAL
+        lResTable(Asc("M")) = MET_MONO_MASS_NORMAL
+        lResTable(Asc("N")) = ASN_MONO_MASS
+        lResTable(Asc("P")) = PRO_MONO_MASS
+        lResTable(Asc("Q")) = GLN_MONO_MASS
+        lResTable(Asc("R")) = ARG_MONO_MASS_NORMAL
+        lResTable(Asc("S")) = SER_MONO_MASS
+        lResTable(Asc("T")) = THR_MONO_MASS
+        lResTable(Asc("V")) = VAL_MONO_MASS
+        lResTable(Asc("W")) = TRP_MONO_MASS
+        lResTable(Asc("Y")) = TYR_MONO_MASS
 
         Dim lSimpModSpec As massSpectrometryBase.simpleModificationSpecification
         Dim lModAA As Integer
@@ -445,7 +440,7 @@ Public Class MMaaSequence
                 lResCh = "G"c
             Case HIS_MONO_MASS - aMassAcc To HIS_MONO_MASS + aMassAcc
                 lResCh = "H"c
-            Case IIE_MONO_MASS - aMassAcc To IIE_MONO_MASS + aMassAcc
+            Case ILE_MONO_MASS - aMassAcc To ILE_MONO_MASS + aMassAcc
                 lResCh = "I"c
             Case LYS_MONO_MASS - aMassAcc To LYS_MONO_MASS + aMassAcc
                 lResCh = "K"c
