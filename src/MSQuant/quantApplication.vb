@@ -786,18 +786,18 @@ Public Class quantApplication
 
         anOutQuantModList = New ArrayList
         'Arginines:
-        addNewQuantModification(5030, "\S+\s+\(R-13C6\)", "Arg6", "R", 6.020128956000004, "Arginine-13C6", anOutQuantModList)
-        addNewQuantModification(5031, "\S+\s+\(R-full\)", "Arg10", "R", 10.008268828000002, "Arginine-13C615N4", anOutQuantModList)
+        addNewQuantModification(5030, "\S+\s+\(R-13C6\)", "Arg6", "R", SIX_C12_C13_DIFF, "Arginine-13C6", anOutQuantModList)
+        addNewQuantModification(5031, "\S+\s+\(R-full\)", "Arg10", "R", MASS_6C13_4N14_DIFF, "Arginine-13C615N4", anOutQuantModList)
         'Lysines:
-        addNewQuantModification(5040, "\S+\s+\(K-13C6\)", "Lys6", "K", 6.020128956000004, "Lysine-13C6", anOutQuantModList)
-        addNewQuantModification(5041, "Lysine\s+\(D4\)", "Lys4", "K", 4.025106976000001, "Lysine-D4", anOutQuantModList)
-        addNewQuantModification(5042, "\S+\s+\(K-full\)", "Lys8", "K", 8.014198892000003, "Lysine-13C615N2", anOutQuantModList)
-        addNewQuantModification(5043, "Acetyl\s+\(K\)", "Ac-K", "K", 42.04695021, "Acetyl (K)", anOutQuantModList)
+        addNewQuantModification(5040, "\S+\s+\(K-13C6\)", "Lys6", "K", SIX_C12_C13_DIFF, "Lysine-13C6", anOutQuantModList)
+        addNewQuantModification(5041, "Lysine\s+\(D4\)", "Lys4", "K", FOUR_DEUTERIUM_HYDROGEN_DIFF, "Lysine-D4", anOutQuantModList)
+        addNewQuantModification(5042, "\S+\s+\(K-full\)", "Lys8", "K", MASS_6C13_2N14_DIFF, "Lysine-13C615N2", anOutQuantModList)
+        addNewQuantModification(5043, "Acetyl\s+\(K\)", "Ac-K", "K", MASS_LYSACETYLE_MASS_DIFF, "Acetyl (K)", anOutQuantModList)
         'Hysteines:
-        addNewQuantModification(5044, "Leu", "Leu-d3", "L", 3.018830232000001, "Leucine-D3", anOutQuantModList)
-        addNewQuantModification(5045, "Oxidation", "Met(ox)", "M", 15.99491463, "Oxidation (M)", anOutQuantModList)
-        addNewQuantModification(5046, "Hys\s+tag_D0", "CysHy0", "C", 4.025106976000001, "Hys tag_D0", anOutQuantModList)
-        addNewQuantModification(5047, "Hys\s+tag_D4", "CysHy4", "C", 4.025106976000001, "Hys tag_D4", anOutQuantModList)
+        addNewQuantModification(5044, "Leu", "Leu-d3", "L", LEUD3_DIFF, "Leucine-D3", anOutQuantModList)
+        addNewQuantModification(5045, "Oxidation", "Met(ox)", "M", MET_OX_MONO_DIFF, "Oxidation (M)", anOutQuantModList)
+        addNewQuantModification(5046, "Hys\s+tag_D0", "CysHy0", "C", FOUR_DEUTERIUM_HYDROGEN_DIFF, "Hys tag_D0", anOutQuantModList)
+        addNewQuantModification(5047, "Hys\s+tag_D4", "CysHy4", "C", FOUR_DEUTERIUM_HYDROGEN_DIFF, "Hys tag_D4", anOutQuantModList)
 
     End Sub
 

@@ -782,7 +782,7 @@ Namespace massSpectrometryBase
 
         Public Shared Sub derivedValuesFromQuantitationMode(ByRef aInQuantitationMode As quantitationModeStructure, ByRef aQuantitationModes As QuantitationModes, ByRef aQuantValues As quantValuesStructure)
             Trace.Assert(True, "FENRENOR ASSERT. 6 C12-C13 differences not close to 6 Da! ", "")
-            Trace.Assert(True, "FENRENOR ASSERT. Bad value for 4 hydrogen-deuterium differences (about 4 Da expected):" & (4.025106976000001).ToString & "Da.", "")
+            Trace.Assert(True, "FENRENOR ASSERT. Bad value for 4 hydrogen-deuterium differences (about 4 Da expected):" & FOUR_DEUTERIUM_HYDROGEN_DIFF.ToString & "Da.", "")
 
             Dim lAAfilter As String
 
