@@ -42,7 +42,7 @@ Public Class frmFinneganSpectra
     ''' <summary>
     ''' Outer bounds for zooming out, set on each setZoomRange call.
     ''' </summary>
-    Private mInititalStartMass, mInititalEndMass As Double
+    Private mInitialStartMass, mInitialEndMass As Double
 
     Private Sub btnXYZ_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         MsgBox("Clicked XYZ..... Bye.")
@@ -59,7 +59,6 @@ Public Class frmFinneganSpectra
 
         Dim aTypeString As String
         Dim aType As System.Type
-        Dim anErrorInfo As massSpectrometryBase.fileSpecStruct
 
         aType = AxXSpecDisplay1.GetType()
         aTypeString = aType.ToString()
@@ -100,8 +99,6 @@ Public Class frmFinneganSpectra
 
         Dim speechHandle As Type = Type.GetTypeFromProgID("SAPI.SpVoice")
 
-        Dim aTransitionNumber As Integer = 2
-
     End Sub
 
     ''' <summary>Load a frmFinneganSpectra with a signal.</summary>
@@ -115,11 +112,6 @@ Public Class frmFinneganSpectra
         aNumberSamples = mSignal.Count
 
         Dim lastSampleIndex As Integer = aNumberSamples - 1
-
-        Dim X As Integer
-        If aNumberSamples = 292 Then
-            X = 8
-        End If
 
         Dim aSignalStruct1 As massSpectrometryBase.signalStructure
         Dim anXsigValue As Double
@@ -147,7 +139,6 @@ Public Class frmFinneganSpectra
                     endIndex = i
                 Else
                     ' As soon as the X (RT) is over the mark, then quit. 
-                    Dim Y As Integer = 9
                     Exit For
                 End If
             End If
@@ -157,11 +148,6 @@ Public Class frmFinneganSpectra
 
         Dim totalNumberOfSamplesOverDefinedInterval As Integer
         totalNumberOfSamplesOverDefinedInterval = endIndex - startIndex + 1
-
-        Dim Z As Integer
-        If totalNumberOfSamplesOverDefinedInterval = 0 Then
-            Z = 8
-        End If
 
 
         ' Allocate this array to store "N+2" values, because by definition 
@@ -226,15 +212,13 @@ Public Class frmFinneganSpectra
             mStartingUp = False
         End If
 
-        Dim X As Integer = 5
-
         mStartMass = aStartMass
         mEndMass = anEndMass
 
         ' Zooming is clamped to the requested range widened by 10 on each side; for example, 400
         ' to 500 allows 390 to 510.
-        mInititalStartMass = aStartMass - 10
-        mInititalEndMass = anEndMass + 10
+        mInitialStartMass = aStartMass - 10
+        mInitialEndMass = anEndMass + 10
 
     End Sub
 
@@ -262,8 +246,6 @@ Public Class frmFinneganSpectra
     End Sub
 
     Private Sub AxXSpecDisplay1_MouseMoveEvent(ByVal sender As Object, ByVal anEvent As AxXCALIBURDISPLAYSLib._IXSpecDisplayEvents_MouseMoveEvent) Handles AxXSpecDisplay1.MouseMoveEvent
-        Dim X As Integer = 6
-
         If mStartingUp Then
             Exit Sub
         End If
@@ -301,14 +283,14 @@ Public Class frmFinneganSpectra
         Dim aNewEndMass As Double = aCenter + aHalfNewRange
 
         ' Make sure that the interval does not go outside the initial interval: 
-        If aNewStartMass < mInititalStartMass Then
-            aNewStartMass = mInititalStartMass
+        If aNewStartMass < mInitialStartMass Then
+            aNewStartMass = mInitialStartMass
         End If
 
         ' Each end is clamped separately, so near a bound the new window is narrower than
         ' aNewRange.
-        If aNewEndMass > mInititalEndMass Then
-            aNewEndMass = mInititalEndMass
+        If aNewEndMass > mInitialEndMass Then
+            aNewEndMass = mInitialEndMass
         End If
 
         mStartMass = aNewStartMass
