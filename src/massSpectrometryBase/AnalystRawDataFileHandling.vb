@@ -24,8 +24,6 @@ Namespace massSpectrometryBase
         '
         '*************************************************************
         Public Sub New()
-            Dim x As Integer
-            x = 3
             mANALYSTCOM_Data = New ExploreDataObjects.FMANSpecData
             mANALYSTCOM_WFC = New ExploreDataObjects.FMANWiffFileControl
         End Sub
@@ -34,8 +32,6 @@ Namespace massSpectrometryBase
         '
         '*************************************************************
         Public Overrides Sub doCleanUp()
-            Dim x As Integer
-            x = 53
         End Sub
 
         '*************************************************************
@@ -236,11 +232,6 @@ Namespace massSpectrometryBase
                              aRetentionTime_Secs, _
                              aRetentionTime_Secs)
 
-            If mExperimentInfo.experimentNumber > 0 Then
-                Dim x As Integer
-                x = 8
-            End If
-
             Return aRetentionTime_Secs
 
         End Function
@@ -319,9 +310,6 @@ Namespace massSpectrometryBase
                         If datapoint_intensity > maxY Then
                             maxY = datapoint_intensity
                         End If
-                    Else
-                        Dim dbg1 As Integer
-                        dbg1 = 6
                     End If
                 Next
             End If
