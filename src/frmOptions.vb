@@ -164,8 +164,8 @@ Public Class frmOptions
     ''' On an unlisted value the function ends with no Return and yields 0, which is
     ''' LISTINDEX_ANALYST.
     ''' </summary>
-    Private Shared Function rawFileModeEnum2ListIndex(ByVal aQuantMode As rawFileModeEnum) As Integer
-        Select Case aQuantMode
+    Private Shared Function rawFileModeEnum2ListIndex(ByVal aRawFileMode As rawFileModeEnum) As Integer
+        Select Case aRawFileMode
             Case rawFileModeEnum.enumAnalyst
                 Return LISTINDEX_ANALYST
             Case rawFileModeEnum.enumFinnegan
@@ -175,11 +175,11 @@ Public Class frmOptions
         End Select
     End Function
 
-    Private Sub bttnCancel_Click(ByVal sender As System.Object, ByVal anEvent As System.EventArgs) Handles btnCancel.Click
+    Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal anEvent As System.EventArgs) Handles btnCancel.Click
         Me.Close()
     End Sub
 
-    Private Sub btnOK_Click(ByVal sender As System.Object, ByVal anEvemt As System.EventArgs) Handles btnOK.Click
+    Private Sub btnOK_Click(ByVal sender As System.Object, ByVal anEvent As System.EventArgs) Handles btnOK.Click
         ' A fresh structure. Any field not assigned below keeps its default value rather than the
         ' value from mStartOptions.
         Dim options As New OptionsStruct2
