@@ -165,9 +165,9 @@ Public MustInherit Class rawDataFileHandling
         Trace.Assert(False, "Stop!", "PIL ASSERT. Internal/development assert for stopping execution......")
     End Sub
 
-    Public Sub spectraRange_External(ByVal aRentionTimeRange As retentionTimeRangeStructure, ByRef anOutStartSpectrum As spectrumSpecStructure, ByRef anOutEndSpectrum As spectrumSpecStructure)
+    Public Sub spectraRange_External(ByVal aRetentionTimeRange As retentionTimeRangeStructure, ByRef anOutStartSpectrum As spectrumSpecStructure, ByRef anOutEndSpectrum As spectrumSpecStructure)
         Dim spectraDescription As setEnum = Nothing
-        Me.spectraRange(aRentionTimeRange, anOutStartSpectrum, anOutEndSpectrum, spectraDescription)
+        Me.spectraRange(aRetentionTimeRange, anOutStartSpectrum, anOutEndSpectrum, spectraDescription)
 
         Trace.Assert(spectraDescription <> setEnum.eEmptySet, "PIL ASSERT. <message>.")
     End Sub
@@ -242,11 +242,11 @@ Public MustInherit Class rawDataFileHandling
         Return result
     End Function
 
-    Private Sub spectraRange(ByVal aRentionTimeRange As retentionTimeRangeStructure, ByRef anOutStartSpectrum As spectrumSpecStructure, ByRef anOutEndSpectrum As spectrumSpecStructure, ByRef aSpectrumSetDescription As setEnum)
+    Private Sub spectraRange(ByVal aRetentionTimeRange As retentionTimeRangeStructure, ByRef anOutStartSpectrum As spectrumSpecStructure, ByRef anOutEndSpectrum As spectrumSpecStructure, ByRef aSpectrumSetDescription As setEnum)
         Dim range As spectrumRangeStructure = getSpectrumRange()
 
         '===Identify the spectras within specified m_StartTime-m_EndTime.=======================
-        Dim middleTime_secs As Double = 0.5 * (aRentionTimeRange.endTime_secs + aRentionTimeRange.startTime_secs)
+        Dim middleTime_secs As Double = 0.5 * (aRetentionTimeRange.endTime_secs + aRetentionTimeRange.startTime_secs)
         Trace.Assert(middleTime_secs > 0.01, "PIL ASSERT. middleTime_secs>0.01. In spectraRange()")
         Dim middleSpectrumNumber As Integer = Me.retentionTime2SpectrumNumber(middleTime_secs)
         Dim startSpectrumNumber_working As Integer
@@ -256,7 +256,7 @@ Public MustInherit Class rawDataFileHandling
         ' or after the window start. The loop stops on the last spectrum before the window, or at
         ' 0, so adding 1 gives the first spectrum inside it.
         startSpectrumNumber_working = middleSpectrumNumber + 1
-        Do While Me.derived_SpectrumNumber2RetentionTime(startSpectrumNumber_working) >= aRentionTimeRange.startTime_secs AndAlso startSpectrumNumber_working > 0
+        Do While Me.derived_SpectrumNumber2RetentionTime(startSpectrumNumber_working) >= aRetentionTimeRange.startTime_secs AndAlso startSpectrumNumber_working > 0
             startSpectrumNumber_working = startSpectrumNumber_working - 1
         Loop
         anOutStartSpectrum.spectrumNumber = startSpectrumNumber_working + 1
@@ -265,7 +265,7 @@ Public MustInherit Class rawDataFileHandling
         ' after the window end or it is one past range.endSpectrum, so subtracting 1 gives the
         ' last spectrum inside it.
         endSpectrumNumber_working = middleSpectrumNumber - 1
-        Do While Me.derived_SpectrumNumber2RetentionTime(endSpectrumNumber_working) <= aRentionTimeRange.endTime_secs AndAlso endSpectrumNumber_working <= range.endSpectrum
+        Do While Me.derived_SpectrumNumber2RetentionTime(endSpectrumNumber_working) <= aRetentionTimeRange.endTime_secs AndAlso endSpectrumNumber_working <= range.endSpectrum
             endSpectrumNumber_working = endSpectrumNumber_working + 1
         Loop
         anOutEndSpectrum.spectrumNumber = endSpectrumNumber_working - 1
@@ -286,16 +286,16 @@ Public MustInherit Class rawDataFileHandling
         If aSpectrumSetDescription = setEnum.eEmptySet Then
 
             'The retentionTimeRange fell between two spectra. 
-            'Chose the first spectrum before or after the time window specificed by 'aRentionTimeRange'.
+            'Chose the first spectrum before or after the time window specificed by 'aRetentionTimeRange'.
             Dim closestLeftSpectrumNumber As Integer = startSpectrumNumber_working
             ' The working numbers are now the neighbours just outside the window. The downward
             ' walk stopped on the left one, before the window start, and the upward walk stopped
             ' on the right one, after the window end.
-            Dim leftDistance As Double = aRentionTimeRange.startTime_secs - Me.derived_SpectrumNumber2RetentionTime(closestLeftSpectrumNumber)
+            Dim leftDistance As Double = aRetentionTimeRange.startTime_secs - Me.derived_SpectrumNumber2RetentionTime(closestLeftSpectrumNumber)
             Trace.Assert(leftDistance >= 0, "PIL ASSERT. leftDistance >=0.")
 
             Dim closestRightSpectrumNumber As Integer = endSpectrumNumber_working
-            Dim rightDistance As Double = Me.derived_SpectrumNumber2RetentionTime(closestRightSpectrumNumber) - aRentionTimeRange.endTime_secs
+            Dim rightDistance As Double = Me.derived_SpectrumNumber2RetentionTime(closestRightSpectrumNumber) - aRetentionTimeRange.endTime_secs
 
             ' Ties go to the right neighbour. In the 22-28 s example both distances are 2 s, so
             ' spectrum 3 (30 s) is chosen.

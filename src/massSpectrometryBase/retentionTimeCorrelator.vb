@@ -642,7 +642,7 @@ Public NotInheritable Class retentionTimeCorrelator
         Dim minScoreForCorrelation As Double = 30.0
         Dim numOfPeptidesAdded As Integer = 0
         prevScore = 1000000000.0
-        Dim pa As New ArrayList()
+        Dim peptCorrList As New ArrayList()
         Dim pepInd As Integer
         For pepInd = 0 To aProtHitStru.pepts.Count - 1
             Dim pepHit As MolecularSharedStructures.PeptideHitStructure
@@ -659,7 +659,7 @@ Public NotInheritable Class retentionTimeCorrelator
                 peptCorrStru.useForCorrelation = (pepHit.MascotScore > minScoreForCorrelation)
                 peptCorrStru.charge = pepHit.charge
                 peptCorrStru.mass = pepHit.measuredMW
-                pa.Add(peptCorrStru)
+                peptCorrList.Add(peptCorrStru)
             End If
         Next
         ' Sentinel entry. Its sequence and zero mass differ from every real entry, so reaching it
@@ -667,16 +667,16 @@ Public NotInheritable Class retentionTimeCorrelator
         lastInsertedEntry.AAsequence = "ZZZZZZZZZZZZZZZZZZZZZZZZZZZZZZZZZZZZZZZZ"
         lastInsertedEntry.peptIndex = -10000
         lastInsertedEntry.corr_rawFileId = -29000
-        pa.Add(lastInsertedEntry)
-        pa.Sort(New SortBySequenceComparer)
+        peptCorrList.Add(lastInsertedEntry)
+        peptCorrList.Sort(New SortBySequenceComparer)
         lastInsertedPeptide.AAsequence = ""
         Dim n As Integer = 0
         Dim m As Integer = 0
         Dim peptIndex As Integer
-        Dim lastPeptIndex As Integer = pa.Count - 1
+        Dim lastPeptIndex As Integer = peptCorrList.Count - 1
         For peptIndex = 0 To lastPeptIndex
             Dim curPeptCoStru As peptideCorrStruct
-            curPeptCoStru = CType(pa.Item(peptIndex), peptideCorrStruct)
+            curPeptCoStru = CType(peptCorrList.Item(peptIndex), peptideCorrStruct)
             ' Entries are compared with the first entry of the current group, not the previous
             ' entry. The same sequence with a mass within 10 Da joins the group.
             Dim diff As Double = curPeptCoStru.mass - lastInsertedPeptide.mass
@@ -695,7 +695,7 @@ Public NotInheritable Class retentionTimeCorrelator
                 Dim endSpectrum As Integer = m - 1
                 For spectrumInd As Integer = n To endSpectrum
                     Dim curPeptAndFile As peptideCorrStruct
-                    curPeptAndFile = CType(pa.Item(spectrumInd), peptideCorrStruct)
+                    curPeptAndFile = CType(peptCorrList.Item(spectrumInd), peptideCorrStruct)
                     Dim curRawFileId As Integer = curPeptAndFile.corr_rawFileId
                     Dim curPepHit As MolecularSharedStructures.PeptideHitStructure
                     Dim rawFileIdForMap As Integer = curRawFileId
