@@ -341,36 +341,36 @@ Public Class quantApplication
 
 
         Try
-            Dim toReturn As XmlNode
-            toReturn = optionsFileLoad(mMSQOptionsFileName_FullPath, "MascotParserOptionsStruct2", 1200, anInDefaultXML, anInNamespaceSpecificationForStructure, mOptionsDOM, mOptionsNsManager)
+            Dim structureNode As XmlNode
+            structureNode = optionsFileLoad(mMSQOptionsFileName_FullPath, "MascotParserOptionsStruct2", 1200, anInDefaultXML, anInNamespaceSpecificationForStructure, mOptionsDOM, mOptionsNsManager)
             ' Only the presence of scoreA decides whether the options are rewritten. A file
             ' holding scoreA but missing later fields keeps the defaults in memory for those
             ' fields and is not completed on disk.
-            useDefaultValues = (toReturn.SelectSingleNode("scoreA", mOptionsNsManager) Is Nothing)
-            extractIntegerFromXmlNode(toReturn, mOptionsNsManager, "scoreA", mOptions.scoreA)
-            extractIntegerFromXmlNode(toReturn, mOptionsNsManager, "scoreB", mOptions.scoreB)
-            extractIntegerFromXmlNode(toReturn, mOptionsNsManager, "scoreC", mOptions.scoreC)
+            useDefaultValues = (structureNode.SelectSingleNode("scoreA", mOptionsNsManager) Is Nothing)
+            extractIntegerFromXmlNode(structureNode, mOptionsNsManager, "scoreA", mOptions.scoreA)
+            extractIntegerFromXmlNode(structureNode, mOptionsNsManager, "scoreB", mOptions.scoreB)
+            extractIntegerFromXmlNode(structureNode, mOptionsNsManager, "scoreC", mOptions.scoreC)
 
-            extractBooleanFromXmlNode(toReturn, mOptionsNsManager, "dontShowIPI", mOptions.dontShowIPI)
-            extractBooleanFromXmlNode(toReturn, mOptionsNsManager, "dontShowMosquito", mOptions.dontShowMosquito)
-            extractBooleanFromXmlNode(toReturn, mOptionsNsManager, "dontShowProtWithNoPeptInABC", mOptions.dontShowProtWithNoPeptInABC)
+            extractBooleanFromXmlNode(structureNode, mOptionsNsManager, "dontShowIPI", mOptions.dontShowIPI)
+            extractBooleanFromXmlNode(structureNode, mOptionsNsManager, "dontShowMosquito", mOptions.dontShowMosquito)
+            extractBooleanFromXmlNode(structureNode, mOptionsNsManager, "dontShowProtWithNoPeptInABC", mOptions.dontShowProtWithNoPeptInABC)
 
-            extractBooleanFromXmlNode(toReturn, mOptionsNsManager, "inclBoldRedPepts", mOptions.inclBoldRedPepts)
-            extractBooleanFromXmlNode(toReturn, mOptionsNsManager, "inclLightRedPepts", mOptions.inclLightRedPepts)
-            extractBooleanFromXmlNode(toReturn, mOptionsNsManager, "inclRedPeptsIfCheckedOnly", mOptions.inclRedPeptsIfCheckedOnly)
-            extractBooleanFromXmlNode(toReturn, mOptionsNsManager, "inclBoldBlackPeptsIfChecked", mOptions.inclBoldBlackPeptsIfChecked)
-            extractBooleanFromXmlNode(toReturn, mOptionsNsManager, "inclBoldBlackPepts", mOptions.inclBoldBlackPepts)
-            extractBooleanFromXmlNode(toReturn, mOptionsNsManager, "inclPeptsInParens", mOptions.inclPeptsInParens)
+            extractBooleanFromXmlNode(structureNode, mOptionsNsManager, "inclBoldRedPepts", mOptions.inclBoldRedPepts)
+            extractBooleanFromXmlNode(structureNode, mOptionsNsManager, "inclLightRedPepts", mOptions.inclLightRedPepts)
+            extractBooleanFromXmlNode(structureNode, mOptionsNsManager, "inclRedPeptsIfCheckedOnly", mOptions.inclRedPeptsIfCheckedOnly)
+            extractBooleanFromXmlNode(structureNode, mOptionsNsManager, "inclBoldBlackPeptsIfChecked", mOptions.inclBoldBlackPeptsIfChecked)
+            extractBooleanFromXmlNode(structureNode, mOptionsNsManager, "inclBoldBlackPepts", mOptions.inclBoldBlackPepts)
+            extractBooleanFromXmlNode(structureNode, mOptionsNsManager, "inclPeptsInParens", mOptions.inclPeptsInParens)
 
-            extractIntegerFromXmlNode(toReturn, mOptionsNsManager, "protDefaultValidation", mOptions.protDefaultValidation)
-            extractIntegerFromXmlNode(toReturn, mOptionsNsManager, "peptDefaultValidation", mOptions.peptDefaultValidation)
-            extractIntegerFromXmlNode(toReturn, mOptionsNsManager, "quantModeCode", mOptions.quantModeCode)
+            extractIntegerFromXmlNode(structureNode, mOptionsNsManager, "protDefaultValidation", mOptions.protDefaultValidation)
+            extractIntegerFromXmlNode(structureNode, mOptionsNsManager, "peptDefaultValidation", mOptions.peptDefaultValidation)
+            extractIntegerFromXmlNode(structureNode, mOptionsNsManager, "quantModeCode", mOptions.quantModeCode)
 
-            extractIntegerFromXmlNode(toReturn, mOptionsNsManager, "checkSum", mOptions.checkSum)
+            extractIntegerFromXmlNode(structureNode, mOptionsNsManager, "checkSum", mOptions.checkSum)
 
             ' An unrecognised rawFileMode string leaves the value set by defaultOptions.
             Dim rawFileMode As String = "enumAnalyst"
-            extractStringFromXmlNode(toReturn, mOptionsNsManager, "rawFileMode", rawFileMode)
+            extractStringFromXmlNode(structureNode, mOptionsNsManager, "rawFileMode", rawFileMode)
             Select Case rawFileMode
                 Case "enumAnalyst"
                     mOptions.rawFileMode = rawFileModeEnum.enumAnalyst
@@ -515,12 +515,12 @@ Public Class quantApplication
         Dim anInNamespaceSpecificationForStructure As String = "http://schemas.microsoft.com/clr/nsassem/massSpectrometryBase/Mascot%20Parser%2C%20Version%3D1.0.1419.18653%2C%20Culture%3Dneutral%2C%20PublicKeyToken%3Dnull"
 
         Try
-            Dim toReturn As XmlNode
-            toReturn = optionsFileLoad(mMiscOptionsFileName_FullPath, "miscSettingsStructure", 600, anInDefaultXML, anInNamespaceSpecificationForStructure, mMiscSettingsDOM, mMiscSettingsNsManager)
+            Dim structureNode As XmlNode
+            structureNode = optionsFileLoad(mMiscOptionsFileName_FullPath, "miscSettingsStructure", 600, anInDefaultXML, anInNamespaceSpecificationForStructure, mMiscSettingsDOM, mMiscSettingsNsManager)
 
             Dim useDefaultValues As Boolean
-            useDefaultValues = (toReturn.SelectSingleNode("absoluteMassWindowForXIC", mMiscSettingsNsManager) Is Nothing)
-            extractDoubleFromXmlNode(toReturn, mMiscSettingsNsManager, "absoluteMassWindowForXIC", mMiscSettingsStructure2.absoluteMassWindowForXIC)
+            useDefaultValues = (structureNode.SelectSingleNode("absoluteMassWindowForXIC", mMiscSettingsNsManager) Is Nothing)
+            extractDoubleFromXmlNode(structureNode, mMiscSettingsNsManager, "absoluteMassWindowForXIC", mMiscSettingsStructure2.absoluteMassWindowForXIC)
 
             If useDefaultValues Then
                 PersistMiscSettings()
@@ -829,18 +829,18 @@ Public Class quantApplication
         Dim anInNamespaceSpecificationForStructure As String = "http://schemas.microsoft.com/clr/nsassem/massSpectrometryBase/Mascot%20Parser%2C%20Version%3D1.0.1419.18653%2C%20Culture%3Dneutral%2C%20PublicKeyToken%3Dnull"
 
         Try
-            Dim toReturn As XmlNode
-            toReturn = optionsFileLoad(mCorrelationSettingsFileName_FullPath, "correlationSettingsStructure", 700, anInDefaultXML, anInNamespaceSpecificationForStructure, mCorrelationSettingsDOM, mCorrelationSettingsNsManager)
+            Dim structureNode As XmlNode
+            structureNode = optionsFileLoad(mCorrelationSettingsFileName_FullPath, "correlationSettingsStructure", 700, anInDefaultXML, anInNamespaceSpecificationForStructure, mCorrelationSettingsDOM, mCorrelationSettingsNsManager)
             ' Only doNotInsertNewPeptides decides whether the whole set is written back. If it is
             ' absent, the file is rewritten, with loaded values kept and defaults for the other
             ' fields.
-            useDefaultValues = (toReturn.SelectSingleNode("doNotInsertNewPeptides", mCorrelationSettingsNsManager) Is Nothing)
-            extractBooleanFromXmlNode(toReturn, mCorrelationSettingsNsManager, "doNotInsertNewPeptides", mCorrSettings.doNotInsertNewPeptides)
-            extractBooleanFromXmlNode(toReturn, mCorrelationSettingsNsManager, "insertPeptidesInLCTimeRange", mCorrSettings.insertPeptidesInLCTimeRange)
-            extractDoubleFromXmlNode(toReturn, mCorrelationSettingsNsManager, "startLCtimeForInsertion_Secs", mCorrSettings.startLCtimeForInsertion_Secs)
-            extractDoubleFromXmlNode(toReturn, mCorrelationSettingsNsManager, "endLCtimeForInsertion_Secs", mCorrSettings.endLCtimeForInsertion_Secs)
-            extractDoubleFromXmlNode(toReturn, mCorrelationSettingsNsManager, "leftLCwindowSecs", mCorrSettings.leftLCwindowSecs)
-            extractDoubleFromXmlNode(toReturn, mCorrelationSettingsNsManager, "rightLCwindowSecs", mCorrSettings.rightLCwindowSecs)
+            useDefaultValues = (structureNode.SelectSingleNode("doNotInsertNewPeptides", mCorrelationSettingsNsManager) Is Nothing)
+            extractBooleanFromXmlNode(structureNode, mCorrelationSettingsNsManager, "doNotInsertNewPeptides", mCorrSettings.doNotInsertNewPeptides)
+            extractBooleanFromXmlNode(structureNode, mCorrelationSettingsNsManager, "insertPeptidesInLCTimeRange", mCorrSettings.insertPeptidesInLCTimeRange)
+            extractDoubleFromXmlNode(structureNode, mCorrelationSettingsNsManager, "startLCtimeForInsertion_Secs", mCorrSettings.startLCtimeForInsertion_Secs)
+            extractDoubleFromXmlNode(structureNode, mCorrelationSettingsNsManager, "endLCtimeForInsertion_Secs", mCorrSettings.endLCtimeForInsertion_Secs)
+            extractDoubleFromXmlNode(structureNode, mCorrelationSettingsNsManager, "leftLCwindowSecs", mCorrSettings.leftLCwindowSecs)
+            extractDoubleFromXmlNode(structureNode, mCorrelationSettingsNsManager, "rightLCwindowSecs", mCorrSettings.rightLCwindowSecs)
         Catch ex As Exception
             MsgBox("Could load settings from options file " & mCorrelationSettingsFileName_FullPath & ". Using default values instead." & vbCrLf & vbCrLf & "Some details, exception: " & ex.Message & "..........")
             ' Same rebuild as in loadOptions, so that PersistCorrSettings has a correlation DOM to
