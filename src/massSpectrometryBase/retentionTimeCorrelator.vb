@@ -846,7 +846,7 @@ Public NotInheritable Class retentionTimeCorrelator
                                  ByRef aXVals() As Double, ByVal anA As Double, _
                                  ByVal aB As Double, ByRef anYVals() As Double, _
                                  ByRef anInOutStringBuffer As System.Text.StringBuilder)
-        Dim cx As Double
+        Dim yErr As Double
         mCorrReport.Append(aHeadline & LINEEND)
         ' The columns are X, Y, X again, and the residual Y - (A*X + B). The method writes to
         ' mCorrReport, which is also the builder both callers pass.
@@ -857,9 +857,9 @@ Public NotInheritable Class retentionTimeCorrelator
             Dim curX As Double = aXVals(i)
             Dim cy As Double = anYVals(i)
             Dim yfit As Double = anA * curX + aB
-            cx = cy - yfit
+            yErr = cy - yfit
             mCorrReport.Append(curX & vbTab & cy & _
-                               vbTab & curX & vbTab & cx & LINEEND)
+                               vbTab & curX & vbTab & yErr & LINEEND)
         Next
 
     End Sub
