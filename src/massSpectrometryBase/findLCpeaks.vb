@@ -17,7 +17,6 @@ Namespace massSpectrometryBase
         Dim mPept As MolecularSharedStructures.PeptideHitStructure
 
         Dim mRawDataFileHandling As rawDataFileHandling
-        Dim mStartCycle As Integer
         Dim mNextMScycle As Integer
 
         Dim mProt As MolecularSharedStructures.ProteinHitStructure
@@ -82,7 +81,6 @@ Namespace massSpectrometryBase
             ' The start cycle is mapped to an MS spectrum number, so the first chunk step matches
             ' mNextMScycle.
             Dim lActualStartCycle As Integer = mRawDataFileHandling.spectrumNumberForMSspectrum(aStartCycle)
-            mStartCycle = lActualStartCycle
 
             mNextMScycle = lActualStartCycle
 
